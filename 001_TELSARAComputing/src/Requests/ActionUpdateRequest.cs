@@ -1,0 +1,66 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Globalization;
+using Newtonsoft.Json;
+using TELSARA.Computing.Responses;
+using TELSARA.Computing.Utils;
+
+namespace TELSARA.Computing.Requests
+{
+    /// <summary>
+    /// Updates an action with a PUT to /action/v2/{ActionId}, using the same fields as the create
+    /// request.
+    /// </summary>
+    public class ActionUpdateRequest : HydrogenProvisioningRequest<GeneralResponse>
+    {
+        public String ActionId { get; set; }
+
+        public String ActionCode { get; set; }
+
+        public Object Metadata { get; set; }
+
+        public ActionUpdateRequest(
+            String actionId,
+            String actionCode)
+        {
+            ActionId = actionId;
+
+            ActionCode = actionCode;
+        }
+
+        public override String GetUrl()
+        {
+            return String.Format(CultureInfo.InvariantCulture, "/action/v2/{0}", ActionId);
+        }
+
+        public override HttpMethod GetHttpMethod()
+        {
+            return HttpMethod.PUT;
+        }
+
+        public override void Validate()
+        {
+            // ActionId is required because it forms the URL path. ActionCode is not checked here.
+            RequestValidator.ValidateRequired("ActionId", ActionId);
+        }
+
+        public override IDictionary<String, String> GetRequestHeaders()
+        {
+            var headers = base.GetRequestHeaders();
+            // This assumes the base class returns a dictionary that can be changed and does not
+            // already hold this key.
+            headers.Add("x-ads-force", "true");
+            return headers;
+        }
+
+        public override IDictionary<String, String> GetFormParameters()
+        {
+            var pamaters = _CreateDefaultUrlPamaters();
+            pamaters.Add("action-code", ActionCode);
+            // Metadata is sent as a JSON string and is left out when it is null.
+            pamaters.Add("action-metadata", (Metadata != null) ? JsonConvert.SerializeObject(Metadata) : null);
+            return pamaters;
+        }
+    }
+}

@@ -1,0 +1,37 @@
+namespace TELSARA.Storage.Responses.XML {
+    using System.Xml.Serialization;
+    
+    
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "4.0.30319.1")]
+    [System.SerializableAttribute()]
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.ComponentModel.DesignerCategoryAttribute("code")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://ns.autodesk.com/storage/v1")]
+    public partial class AccessControlList {
+        
+        private ACLItem[] allowField;
+        
+        private ACLItem[] denyField;
+        
+        [System.Xml.Serialization.XmlElementAttribute("Allow")]
+        public ACLItem[] Allow {
+            get {
+                return this.allowField;
+            }
+            set {
+                this.allowField = value;
+            }
+        }
+        
+        [System.Xml.Serialization.XmlElementAttribute("Deny")]
+        public ACLItem[] Deny {
+            get {
+                return this.denyField;
+            }
+            set {
+                this.denyField = value;
+            }
+        }
+    }
+    
+}

@@ -1,0 +1,66 @@
+Imports System.Runtime.InteropServices
+
+Public Class NumberedDataGrid
+
+    ''' <summary>
+    ''' Square up the 'Return' key with the 'Tab'
+    ''' </summary>
+    ''' <param name="keyData"></param>
+    ''' <returns></returns>
+    Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+        ' Masking with KeyCode catches Enter under any modifier, and the full keyData is passed on
+        ' so Shift+Enter still moves backward the way Shift+Tab does.
+        Select Case (keyData And Keys.KeyCode)
+            Case Keys.Enter
+                Return ProcessTabKey(keyData)
+            Case Else
+                Return MyBase.ProcessDialogKey(keyData)
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' Square up the 'Return' key with the 'Tab'
+    ''' </summary>
+    ''' <param name="e"></param>
+    ''' <returns></returns>
+    Protected Overrides Function ProcessDataGridViewKey(ByVal e As KeyEventArgs) As Boolean
+        ' Enter also arrives here while the grid has focus outside an edit, so both hooks are
+        ' needed for Enter to behave like Tab everywhere.
+        If e.KeyCode = Keys.Enter Then
+            Return ProcessTabKey(e.KeyData)
+        End If
+        Return MyBase.ProcessDataGridViewKey(e)
+    End Function
+
+    ''' <summary>
+    ''' Add numbers to the row header 
+    ''' </summary>
+    ''' <param name="e"></param>
+    Protected Overrides Sub OnRowPostPaint(ByVal e As System.Windows.Forms.DataGridViewRowPostPaintEventArgs)
+
+        'Get the row index then convert to string
+        Dim strRowNumber As String = (e.RowIndex() + 1).ToString()
+
+        'Get string size
+        Dim size As SizeF = e.Graphics.MeasureString(strRowNumber, Me.Font)
+
+        'If the row header is not wide enough to fit the row index then expand it.
+        If (Me.RowHeadersWidth < CType((size.Width + 20), Int32)) Then
+            Me.RowHeadersWidth = CType((size.Width + 20), Int32)
+        End If
+
+        'Get the default text brush values.
+        Dim b As Brush = SystemBrushes.ControlText
+
+        'Draw the text
+        e.Graphics.DrawString(strRowNumber, Me.Font, b, _
+                             (e.RowBounds.Location.X + 15), _
+                             (e.RowBounds.Location.Y + ((e.RowBounds.Height - size.Height) / 2)))
+
+        ' The base call runs after drawing, so anything attached to RowPostPaint paints over the
+        ' number.
+        MyBase.OnRowPostPaint(e)
+    End Sub
+
+
+End Class

@@ -1,0 +1,62 @@
+using System;
+using Autodesk.AutoCAD.DatabaseServices;
+
+namespace BelretecEarthWorkPlan
+{
+    /// <summary>
+    /// Wraps a database object with a transaction that is committed, never aborted, when disposed.
+    /// </summary>
+    public class EWPObjectReadWrite<ObjectType> : IDisposable
+        where ObjectType : DBObject
+    {
+        public ObjectType DbObject { get; private set; }
+
+        ~EWPObjectReadWrite()
+        {
+            Dispose(false);
+        }
+
+        public void Dispose()
+        {
+            Dispose(true);
+            GC.SuppressFinalize(this);
+        }
+
+        private Transaction transaction;
+        private bool disposed;
+
+        private void Dispose(bool disposing)
+        {
+            // Set only after a commit succeeds or when there is no transaction, so a failed commit
+            // leaves this false.
+            if (this.disposed) { return; }
+
+            try
+            {
+                if (this.transaction != null)
+                {
+                    // Commits on both paths, including when called from the finalizer.
+                    this.transaction.Commit();
+                }
+            }
+            catch (Autodesk.AutoCAD.Runtime.Exception e)
+            {
+                throw new Autodesk.AutoCAD.Runtime.Exception(
+                    e.ErrorStatus,
+                    "Transation commit failed.",
+                    e
+                    );
+            }
+            finally
+            {
+                // The finalizer path does not dispose the transaction itself.
+                if (disposing && this.transaction != null)
+                {
+                    this.transaction.Dispose();
+                }
+            }
+
+            this.disposed = true;
+        }
+    }
+}

@@ -1,0 +1,153 @@
+using System;
+using System.Windows.Forms;
+using Autodesk.BELRETEC.Interop.Land;
+using Autodesk.BELRETEC.Interop.UiLand;
+using Autodesk.AutoCAD.Interop;
+using Autodesk.AutoCAD.Interop.Common;
+
+namespace BelretecEarthWorkPlan
+{
+    public partial class EarthWorkConstructionPlanUI : Form
+    {
+        /// <summary>
+        ///     表示网格旋转角度
+        /// </summary>
+        private double rotation_angle_value;
+        private double m_nGridOriX;
+        private double m_nGridOriY;
+        private AcadLWPolyline m_PlContour;
+        private EarthWorkConstructionPlanUI.ButtonStatus m_buttonclick;
+        private ComboBox FinishedSurfaceComboBox;
+        private ComboBox ExistingSurfaceComboBox;
+        private TextBox GridPointYTextBox;
+        private TextBox GridPointXTextBox;
+        private ProgressBar CreatingPlanProgressBar;
+        private GroupBox CreatingPlanGroupBox;
+        private string horizontal_interval;
+        private string vertical_interval;
+        private double angle_between_grid_lines_value;
+        private bool statistical_table;
+        private bool distance_lable;
+        private string method;
+        private System.Collections.ArrayList SurfaceArray;
+        private BelretecSurfaces g_oAllSurfs;
+
+        private void CreateButton_Click(object sender, EventArgs e)
+        {
+            bool flag1 = false;
+            CreatingPlanGroupBox.Visible = true;
+            CreatingPlanProgressBar.Visible = true;
+            string existingSurfaceComboBox = ExistingSurfaceComboBox.Text;
+            string finishedSurfaceComboBox = FinishedSurfaceComboBox.Text;
+            string earthWorkEntityName = existingSurfaceComboBox + "@" + finishedSurfaceComboBox;
+            // Entities already drawn for this existing@finished surface pair are removed first, so
+            // running again replaces the plan rather than adding a second one.
+            DeleteThisEarthWorkEntities(ref Utilities.EarthWorkSetting, earthWorkEntityName);
+            Utilities.EarthWorkSetting.XSpace = Convert.ToDouble(horizontal_interval.TrimEnd('\''));
+            Utilities.EarthWorkSetting.YSpace = Convert.ToDouble(vertical_interval.TrimEnd('\''));
+            Utilities.EarthWorkSetting.DrawHorVerStatTable = statistical_table;
+            Utilities.EarthWorkSetting.DrawStatGridSpace = distance_lable;
+            if (method == Properties.Resources.NameAccuracyMethod)
+                Utilities.EarthWorkSetting.AccurateCalculate = true;
+            else
+                Utilities.EarthWorkSetting.AccurateCalculate = false;
+            // Settings are written to file before drawing, so they are saved even if drawing
+            // fails.
+            Utilities.EarthWorkSetting.WriteToFile();
+            ProgressBar empty = new ProgressBar();
+            ProgressBar creatingPlanProgressBar = CreatingPlanProgressBar;
+            // Only a right angle between grid lines (pi/2, compared exactly) is drawn; any other
+            // angle falls to the final else, which sets flag1 true and reports success without
+            // drawing anything.
+            if (rotation_angle_value == 0.0 && angle_between_grid_lines_value == 1.570796326794895)
+            {
+                if (m_PlContour != null)
+                    flag1 = DrawEarthWorkPline(existingSurfaceComboBox, finishedSurfaceComboBox, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                else
+                    flag1 = DrawEarthWorkSurf(existingSurfaceComboBox, finishedSurfaceComboBox, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+            }
+            else if (angle_between_grid_lines_value == 1.570796326794895)
+            {
+                Utilities.BasePoint[0] = Convert.ToDouble(GridPointXTextBox.Text.TrimEnd('\''));
+                Utilities.BasePoint[1] = Convert.ToDouble(GridPointYTextBox.Text.TrimEnd('\''));
+                Utilities.BasePoint[2] = 0.0;
+                // Both surfaces are rotated by the negative grid angle about the typed base point
+                // so the grid becomes axis-aligned for the draw calls; they are rotated back after
+                // drawing, so an exception in between leaves them rotated.
+                g_oAllSurfs[finishedSurfaceComboBox].Rotate(Utilities.BasePoint, -rotation_angle_value);
+                g_oAllSurfs[existingSurfaceComboBox].Rotate(Utilities.BasePoint, -rotation_angle_value);
+                if (m_PlContour != null)
+                {
+                    // The boundary gets the same temporary rotation as the surfaces so it stays
+                    // aligned with them, and is restored right after drawing.
+                    m_PlContour.Rotate(Utilities.BasePoint, -rotation_angle_value);
+                    flag1 = DrawEarthWorkPline(existingSurfaceComboBox, finishedSurfaceComboBox, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    m_PlContour.Rotate(Utilities.BasePoint, rotation_angle_value);
+                }
+                else
+                    flag1 = DrawEarthWorkSurf(existingSurfaceComboBox, finishedSurfaceComboBox, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                // Undoing the rotation must use the same base point and angle; Utilities.BasePoint
+                // is shared, so it must not be changed by the draw calls.
+                g_oAllSurfs[finishedSurfaceComboBox].Rotate(Utilities.BasePoint, rotation_angle_value);
+                g_oAllSurfs[existingSurfaceComboBox].Rotate(Utilities.BasePoint, rotation_angle_value);
+            }
+            else
+                flag1 = true;
+            // The button status is reset before the success check, so it is updated whether or not
+            // drawing succeeded.
+            m_buttonclick = ButtonStatus.Others;
+            if (!flag1)
+                return;
+            EWPApplication.MessageBox(Properties.Resources.PromptCreateEarthWorkConstructionPlanSucceed);
+            Close();
+        }
+
+        /// <summary>
+        ///     基点坐标寻找的公用类，对于沿任意线段旋转的土方分析计算及图形绘制，首先远心点应该表示在剖面线上
+        /// </summary>
+        /// <param name="sDgnSurfName">地块曲面对象名称</param>
+        public double[] FindBasePoint(string sDgnSurfName)
+        {
+            BelretecSurface g_oAllSurf = g_oAllSurfs[sDgnSurfName];
+            double[] dGridCoordinates = (double[])g_oAllSurf.Points;
+            int num = dGridCoordinates.Length;
+            double[] dCoordinates = new double[4];
+            // Takes the middle entry of the flat coordinate array as x and the next entry as y;
+            // with an odd length or a layout other than x,y pairs these may not form one point.
+            dCoordinates[0] = dGridCoordinates[num / 2];
+            dCoordinates[1] = dGridCoordinates[num / 2 + 1];
+            dCoordinates[2] = dCoordinates[0] + 100.0;
+            dCoordinates[3] = dCoordinates[1];
+            AcadLWPolyline acadLwPolyline = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
+            double[] numArray = new double[3];
+            numArray[0] = dCoordinates[0];
+            numArray[1] = dCoordinates[1];
+            numArray[2] = 0.0;
+            acadLwPolyline.Rotate(numArray, rotation_angle_value);
+            AcadLWPolyline plArc = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
+            // The second polyline is turned a further pi/2, perpendicular to the first.
+            plArc.Rotate(numArray, rotation_angle_value + 1.570796326794895);
+            double moveDistance = 0.1;
+            // The loop has no exit, so this method never returns a value.
+            while (true)
+            {
+                object intersectPoints = g_oAllSurf.IntersectWith(acadLwPolyline, AcExtendOption.acExtendBoth);
+                // Each pass moves the line 0.1 further along the normal to the rotated direction,
+                // so after n passes the offset is 0.1*n; for an angle of 0 the start drops by that
+                // amount in y.
+                dCoordinates[0] = ((double[])acadLwPolyline.Coordinates)[0] + moveDistance * Math.Sin(rotation_angle_value);
+                dCoordinates[1] = ((double[])acadLwPolyline.Coordinates)[1] - moveDistance * Math.Cos(rotation_angle_value);
+                dCoordinates[2] = dCoordinates[0] + 100.0;
+                dCoordinates[3] = dCoordinates[1];
+                acadLwPolyline.Delete();
+                numArray[0] = dCoordinates[0];
+                numArray[1] = dCoordinates[1];
+                numArray[2] = 0.0;
+                acadLwPolyline = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
+                acadLwPolyline.Rotate(numArray, rotation_angle_value);
+                moveDistance += 0.1;
+            }
+        }
+
+    }
+}
