@@ -1,0 +1,11 @@
+namespace RenbeTo
+{
+    /// <summary>
+    /// Units of the client's drawing.
+    /// </summary>
+    public enum UnitType
+    {
+        Metric,
+        Imperial
+    }
+}
