@@ -1,5 +1,3 @@
-using TELSARA.Computing.Messages;
-
 namespace TELSARA.Computing
 {
     /// <summary>

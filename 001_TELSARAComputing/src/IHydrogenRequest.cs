@@ -1,4 +1,3 @@
-using TELSARA.Computing.Messages;
 using System.Collections.Generic;
 
 namespace TELSARA.Computing
