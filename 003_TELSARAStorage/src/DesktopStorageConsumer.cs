@@ -6,7 +6,6 @@ using TELSARA.Common;
 using TELSARA.Identity;
 using TELSARA.Storage.Utils;
 using DotNetOpenAuth;
-using DotNetOpenAuth.Logging;
 using DotNetOpenAuth.Messaging;
 using DotNetOpenAuth.OAuth;
 using TELSARA.Storage.Responses;

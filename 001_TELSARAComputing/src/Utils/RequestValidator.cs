@@ -9,7 +9,7 @@ namespace TELSARA.Computing.Utils
     /// <summary>
     /// Checks required arguments before a request is sent, so missing values fail locally.
     /// </summary>
-    internal static class RequestValidator
+    public static class RequestValidator
     {
         private const string MissingRequiredArgumentMessageFormat = "Missing required arguments: {0}.";
 

@@ -1,7 +1,6 @@
 using TELSARA.Common.Exceptions;
 using TELSARA.Computing;
 using TELSARA.Provider.Computing;
-using TELSARA.Storage.Methods;
 using TELSARA.Storage.Models;
 using TELSARA.Storage.Requests;
 using TELSARA.Storage.Responses;

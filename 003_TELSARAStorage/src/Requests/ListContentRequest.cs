@@ -2,6 +2,7 @@ using System.Collections.Generic;
 using System.Globalization;
 using TELSARA.Common;
 using TELSARA.Computing;
+using TELSARA.Computing.Utils;
 using TELSARA.Storage.Responses;
 
 namespace TELSARA.Storage.Requests
