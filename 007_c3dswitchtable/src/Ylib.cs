@@ -26,9 +26,9 @@ namespace c3d_switchtable
         }
          public static string getARXSupportDir(int imodule){
             string r = Assembly.GetAssembly(typeof(Ylib)).Location;
-            // The result keeps the trailing backslash, so a file name can be added straight after
-            // it.
-            r = r.Substring(0, r.LastIndexOf('\\')+1);
+            // The result keeps the trailing directory separator, so a file name can be added straight
+            // after it.
+            r = r.Substring(0, r.LastIndexOf(System.IO.Path.DirectorySeparatorChar)+1);
             return r;
         }
 
