@@ -134,6 +134,11 @@ namespace Autodesk.AutoCAD.ApplicationServices
         /// <summary>Queues the text (commands and answers, each ended by a space or new line) to run after the
         /// current command, as if typed.</summary>
         public void SendStringToExecute(string command, bool activate, bool wrapUpInactiveDoc, bool echoCommand) => HostSession.Send(command);
+
+        /// <summary>Called by the session when a command has ended (cancelled: it failed); a plug-in's file may
+        /// implement OnCommandEnded to raise the document's command events.</summary>
+        internal void CommandDone(string globalName, bool cancelled) => OnCommandEnded(globalName, cancelled);
+        partial void OnCommandEnded(string globalName, bool cancelled);
     }
 
     /// <summary>There is one user and one thread of commands: the lock only marks the scope.</summary>

@@ -6,6 +6,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
 using Autodesk.AutoCAD.Colors;
+using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 using Newtonsoft.Json.Linq;
 using Exception = Autodesk.AutoCAD.Runtime.Exception;
@@ -295,6 +296,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Color Color { get => color; set { BeforeWrite(); color = value ?? throw new ArgumentNullException(nameof(value)); } }
         public short ColorIndex { get => color.ColorIndex; set => Color = Color.FromColorIndex(ColorMethod.ByAci, value); }
         public ObjectId BlockId => OwnerId;
+
+        /// <summary>Moves the entity by d (the host's MOVE command); each kind that can be moved overrides it.</summary>
+        protected internal virtual void MoveBy(Vector3d d) => throw new Exception(ErrorStatus.NotImplementedYet, GetType().Name + " cannot be moved.");
 
         protected internal override void ReadJson(JObject j)
         {

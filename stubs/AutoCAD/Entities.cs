@@ -22,6 +22,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double Angle => new Vector2d(end.X - start.X, end.Y - start.Y).Angle;
         public Vector3d Normal => Vector3d.ZAxis;
 
+        protected internal override void MoveBy(Vector3d d) { BeforeWrite(); start += d; end += d; }
+
         protected internal override void ReadJson(JObject j)
         {
             base.ReadJson(j);
@@ -91,6 +93,13 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 }
                 return sum;
             }
+        }
+
+        protected internal override void MoveBy(Vector3d d)
+        {
+            BeforeWrite();
+            for (int i = 0; i < points.Count; i++) points[i] = new Point2d(points[i].X + d.X, points[i].Y + d.Y);
+            elevation += d.Z;
         }
 
         private void Check(int index)

@@ -85,6 +85,7 @@ namespace Autodesk.AutoCAD.Runtime
         AlreadyInDb,
         NoActiveTransactions,
         UserBreak,
+        FileNotFound,
     }
 
     /// <summary>The host's exception: an error status and a message.</summary>
