@@ -47,7 +47,7 @@ namespace TelsaraExample
             Console.WriteLine("unregister worker {0}: done", workerId);
 
             var channel = client.Execute(new ChannelMetadataUpdateRequest("render-channel", new ChannelMetaData { Version = "2" }));
-            Console.WriteLine("channel render-channel metadata: {0} ({1})", channel.Outcome, channel.Diagnostic);
+            Console.WriteLine("channel render-channel metadata: {0}, {1}", channel.Outcome, channel.Diagnostic);
 
             Console.WriteLine("create action: {0}", client.Execute(new ActionCreateRequest("example-action", "print") { Metadata = new { copies = 1 } }).Outcome);
             Console.WriteLine("update action: {0}", client.Execute(new ActionUpdateRequest("example-action", "print-twice")).Outcome);

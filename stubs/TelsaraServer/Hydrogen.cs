@@ -115,9 +115,10 @@ namespace TelsaraServer
             {
                 throw new HttpError(404, "channel " + id + " does not exist");
             }
-            channel["metadata"] = ParseJson(call.Param("channel-metadata"));
+            JToken metadata = ParseJson(call.Param("channel-metadata")) ?? throw new HttpError(406, "channel-metadata parameter required");
+            channel["metadata"] = metadata;
             JObject reply = Success();
-            reply["diagnostic"] = "metadata of channel " + id + " replaced";
+            reply["diagnostic"] = "metadata of channel " + id + " is now " + metadata.ToString(Newtonsoft.Json.Formatting.None);
             return reply;
         }
 

@@ -96,7 +96,7 @@ namespace TELSARA.Tests
             var response = _client.Execute(new ChannelMetadataUpdateRequest("render-channel", new ChannelMetaData { Version = "2" }));
 
             Assert.Equal("success", response.Outcome);
-            Assert.Contains("render-channel", response.Diagnostic);
+            Assert.Contains("\"version\":\"2\"", response.Diagnostic);
         }
 
         [Fact]
