@@ -42,7 +42,7 @@ namespace TelsaraServer
             {
                 SendXml(call, XmlResponse(new[] { CreateFolder(call, user, service, folderId) }, null));
             }
-            else throw new HttpError(405, call.Method + " is not allowed on a folder");
+            else throw new HttpError(400, call.Method + " is not served on a folder");
         }
 
         private void Files(Call call, string user, string service, string folderId, string fileId)
@@ -69,7 +69,7 @@ namespace TelsaraServer
                 if (call.Json) Reply(call, new JObject { ["Files"] = new JObject { ["File"] = new JArray(JsonItem(file)) } });
                 else SendXml(call, XmlResponse(new[] { file }, null));
             }
-            else throw new HttpError(405, call.Method + " is not allowed on a file");
+            else throw new HttpError(400, call.Method + " is not served on a file");
         }
 
         private Item Folder(string user, string service, string id)
