@@ -2,7 +2,6 @@ using System;
 using System.Globalization;
 using System.Windows.Forms;
 
-using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 
@@ -99,7 +98,7 @@ namespace c3d_switchtable
 
         private void btnPick_Click(object sender, EventArgs e)
         {
-            Editor ed = Application.DocumentManager.MdiActiveDocument.Editor;
+            Editor ed = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor;
             using (ed.StartUserInteraction(this))
             {
                 Functions.SelectTurnouts(ref m_oids);
@@ -159,7 +158,7 @@ namespace c3d_switchtable
             }
             ObjectIdCollection toids = type == 3 ? m_oids : new ObjectIdCollection();
 
-            Editor ed = Application.DocumentManager.MdiActiveDocument.Editor;
+            Editor ed = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor;
             using (ed.StartUserInteraction(this))
             {
                 Functions.DrawTable(comboBoxPreset.Text, rowHeight, textHeight, comboBoxColor.Text, type, comboBoxAlignment.Text, ref toids);
