@@ -11,6 +11,12 @@ namespace BelretecEarthWorkPlan
     {
         public ObjectType DbObject { get; private set; }
 
+        public EWPObjectReadWrite(ObjectId objectId, OpenMode openMode)
+        {
+            this.transaction = objectId.Database.TransactionManager.StartTransaction();
+            this.DbObject = (ObjectType)this.transaction.GetObject(objectId, openMode);
+        }
+
         ~EWPObjectReadWrite()
         {
             Dispose(false);
