@@ -8,6 +8,7 @@ using System.IO;
 using System.Reflection;
 using System.Windows.Forms;
 using Autodesk.AutoCAD.ApplicationServices;
+using Application = System.Windows.Forms.Application;
 
 namespace AcadHost
 {
