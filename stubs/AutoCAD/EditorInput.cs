@@ -131,6 +131,7 @@ namespace Autodesk.AutoCAD.EditorInput
     public partial class PromptAngleOptions : PromptOptions
     {
         public PromptAngleOptions(string message) : base(message) { }
+        public bool AllowArbitraryInput { get; set; }
         public Point3d BasePoint { get; set; }
         public bool UseBasePoint { get; set; }
         public bool UseDashedLine { get; set; }
@@ -342,7 +343,12 @@ namespace Autodesk.AutoCAD.EditorInput
                     }
                     a = new Vector2d(p.X - from.X, p.Y - from.Y).Angle;
                 }
-                else if (!TryAngle(line, out a)) { WriteNote("Requires valid numeric angle or two points."); continue; }
+                else if (!TryAngle(line, out a))
+                {
+                    if (options.AllowArbitraryInput) return new PromptDoubleResult(PromptStatus.Other, line, 0);
+                    WriteNote("Requires valid numeric angle or two points.");
+                    continue;
+                }
                 if (a == 0 && !options.AllowZero) { WriteNote("Value must be nonzero."); continue; }
                 return new PromptDoubleResult(PromptStatus.OK, null, a);
             }
