@@ -35,6 +35,13 @@ namespace Autodesk.Civil.DatabaseServices
         /// <summary>The design speeds in the order of their stations.</summary>
         public DesignSpeedCollection DesignSpeeds => new DesignSpeedCollection(this);
 
+        /// <summary>Moves the path; the stations stay with it.</summary>
+        protected internal override void MoveBy(Vector3d d)
+        {
+            BeforeWrite();
+            path = path.Select(p => new Point2d(p.X + d.X, p.Y + d.Y)).ToList();
+        }
+
         protected internal override void ReadJson(JObject j)
         {
             base.ReadJson(j);

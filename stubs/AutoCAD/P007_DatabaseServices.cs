@@ -132,7 +132,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             string name = Path.GetFileName(fileName);
             foreach (string dir in new[] { Path.GetDirectoryName(database?.Filename ?? ""), Directory.GetCurrentDirectory() })
                 if (!string.IsNullOrEmpty(dir) && File.Exists(Path.Combine(dir, name))) return Path.Combine(dir, name);
-            throw new Exception(ErrorStatus.KeyNotFound, "eFileNotFound: " + fileName);
+            throw new Exception(ErrorStatus.FileNotFound, fileName);
         }
     }
 }

@@ -18,7 +18,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public event CommandEventHandler CommandCancelled;
 
         /// <summary>After a command: CommandEnded when it returned, CommandCancelled when it failed.</summary>
-        internal void RaiseCommandEnded(string name, bool cancelled) =>
-            (cancelled ? CommandCancelled : CommandEnded)?.Invoke(this, new CommandEventArgs(name.ToUpperInvariant()));
+        partial void OnCommandEnded(string globalName, bool cancelled) =>
+            (cancelled ? CommandCancelled : CommandEnded)?.Invoke(this, new CommandEventArgs(globalName.ToUpperInvariant()));
     }
 }

@@ -80,6 +80,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         /// are the layout.</summary>
         public void GenerateLayout() { }
 
+        protected internal override void MoveBy(Vector3d d) { BeforeWrite(); position += d; }
+
         internal CellData At(int row, int col)
         {
             if (row < 0 || row >= rowHeights.Count || col < 0 || col >= columnWidths.Count) throw new Exception(ErrorStatus.InvalidIndex);
