@@ -206,7 +206,7 @@ namespace Autodesk.AutoCAD.EditorInput
             string p = (prompt ?? "").TrimEnd();
             HostSession.Out.Write(p.EndsWith(":") ? p + " " : p + ": ");
             string line = HostSession.NextLine();
-            HostSession.Out.WriteLine(HostSession.EchoInput && line != null ? line : "");
+            if (line == null || HostSession.EchoInput) HostSession.Out.WriteLine(line);
             return line?.Trim();
         }
 
