@@ -63,13 +63,13 @@ Friend Class DataGridPage
     End Sub
 
     ''' <summary>
-    ''' Counts every grid row, including the new-row entry, minus side shots. Every side cell must
-    ''' hold a value, or Equals throws.
+    ''' Counts every grid row, including the new-row entry, minus side shots. An empty side cell
+    ''' counts as a row.
     ''' </summary>
     Public Function getNonSideShotRowCount() As Integer
         Dim nonSideShotRowCount As Integer = DataEntryGrid.Rows.Count
         For Each row As DataGridViewRow In DataEntryGrid.Rows
-            If row.Cells(0).Value.Equals("Side Shot") Then
+            If "Side Shot".Equals(row.Cells(0).Value) Then
                 nonSideShotRowCount -= 1
             End If
         Next
@@ -1076,9 +1076,9 @@ Friend Class DataGridPage
     Private Function getLastNonSideShotRow(ByVal rowIndex As Integer) As DataGridViewRow
         For i As Integer = rowIndex - 1 To 0 Step -1
             Dim row As DataGridViewRow = DataEntryGrid.Rows.Item(i)
-            ' Returns Nothing for row 0 and for rows with only side shots above them. Side cells
-            ' must not be empty.
-            If row.Cells.Item(0).Value.Equals("Side Shot") Then
+            ' Returns Nothing for row 0 and for rows with only side shots above them. An empty side
+            ' cell counts as a leg.
+            If "Side Shot".Equals(row.Cells.Item(0).Value) Then
                 Continue For
             End If
             Return row

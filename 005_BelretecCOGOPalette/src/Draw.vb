@@ -88,7 +88,7 @@ Public Class Draw
         bDrawn = False
         Dim pname As String
         With row
-            pname = (.Cells(0).Value).ToString
+            pname = CStr(.Cells(0).Value)
         End With
         If pname = "Line" OrElse pname = "Side Shot" Then
             bDrawn = True
