@@ -130,7 +130,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         {
             if (File.Exists(fileName)) return Path.GetFullPath(fileName);
             string name = Path.GetFileName(fileName);
-            foreach (string dir in new[] { Path.GetDirectoryName(database?.Filename ?? ""), Directory.GetCurrentDirectory() })
+            foreach (string dir in new[] { database?.Filename == null ? null : Path.GetDirectoryName(database.Filename), Directory.GetCurrentDirectory() })
                 if (!string.IsNullOrEmpty(dir) && File.Exists(Path.Combine(dir, name))) return Path.Combine(dir, name);
             throw new Exception(ErrorStatus.FileNotFound, fileName);
         }
