@@ -36,7 +36,8 @@ namespace AcadHost
             {
                 if (HostSession.Step()) return;
                 timer.Stop();
-                HostSession.Quit();
+                try { HostSession.Quit(); }
+                catch (Exception ex) { Console.WriteLine("Error on quitting: " + ex); }
                 Application.ExitThread();
             };
             timer.Start();
