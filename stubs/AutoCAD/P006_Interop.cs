@@ -76,7 +76,7 @@ namespace Autodesk.AutoCAD.Interop.Common
         public void Rotate(object basePoint, double rotationAngle)
         {
             Point3d center = new Point3d((double[])basePoint);
-            Use(OpenMode.ForWrite, e => { Interop.Turn(e, center, rotationAngle); return 0; });
+            Use(OpenMode.ForWrite, e => { AcadGeometry.Turn(e, center, rotationAngle); return 0; });
         }
 
         /// <summary>Sets the XData of one application: type codes (1001 first, with the name) and values.</summary>
@@ -180,7 +180,7 @@ namespace Autodesk.AutoCAD.Interop.Common
     }
 
     /// <summary>Plane geometry the automation stand-in shares.</summary>
-    internal static class Interop
+    internal static class AcadGeometry
     {
         internal static Point3d Turn(Point3d point, Point3d center, double angle)
             => point.RotateBy(angle, Vector3d.ZAxis, center);
