@@ -26,7 +26,8 @@ namespace BelretecEarthWorkPlan
         [Autodesk.AutoCAD.Runtime.CommandMethod("EarthWorkPlan")]
         public void EarthWorkPlan()
         {
-            new EarthWorkConstructionPlanUI().ShowPlanDialog();
+            using (EarthWorkConstructionPlanUI form = new EarthWorkConstructionPlanUI())
+                form.ShowPlanDialog();
         }
     }
 }
