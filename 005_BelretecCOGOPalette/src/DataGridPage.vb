@@ -1212,7 +1212,7 @@ Friend Class DataGridPage
     End Sub
 
     Private Shared Function arcRowWithChordAngleAndDistance(ByVal row As DataGridViewRow) As Boolean
-        If Not row.Cells(0).Value.Equals("Arc") Then
+        If Not "Arc".Equals(row.Cells(0).Value) Then
             Return False
         End If
         Dim sideAngle As String = DirectCast(row.Cells(1).Value, String)

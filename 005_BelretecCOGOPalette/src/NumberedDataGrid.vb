@@ -33,6 +33,15 @@ Public Class NumberedDataGrid
     End Function
 
     ''' <summary>
+    ''' Mono raises no RowsAdded for the grid's new row, and its new row reads back Nothing: raise it
+    ''' when such a row is entered, so the row gets its default side type as under .NET.
+    ''' </summary>
+    Protected Overrides Sub OnRowEnter(ByVal e As DataGridViewCellEventArgs)
+        If Rows(e.RowIndex).Cells(0).Value Is Nothing Then OnRowsAdded(New DataGridViewRowsAddedEventArgs(e.RowIndex, 1))
+        MyBase.OnRowEnter(e)
+    End Sub
+
+    ''' <summary>
     ''' Add numbers to the row header 
     ''' </summary>
     ''' <param name="e"></param>
