@@ -191,6 +191,7 @@ Partial Class BalancePage
                         linelength = curveArc.Length
                 End Select
                 pointText = pointToString_raw(qpoint)
+                col_points.Add(qpoint)
                 row.Cells(cTrvIndex.eXY).Value = pointText
                 If Not bBalanced Then
                     row.Cells(cTrvIndex.eOrgXY).Value = pointText
@@ -225,6 +226,7 @@ Partial Class BalancePage
                 pt = qpoint
             End If
         Next
+        g_cw = isClockwise(col_points)
         If g_BalancePossible Then
             If g_AugularBalancePossible Then
                 DrawTurnedAngles()
@@ -254,7 +256,7 @@ Partial Class BalancePage
         ' Precision ratio is perimeter over closure length: perimeter 1000 with a 0.05 closure
         ' gives 1 in 20000. A zero closure gives an infinite ratio.
         denominator = 1.0 / (vClosure.Length / dTraverseLength)
-        Dim str_bearing As String = AngleToBearing(vClosure.GetAngleTo(Vector3d.XAxis), 4)
+        Dim str_bearing As String = AngleToBearing(vClosure.AngleOnPlane(xyz), 4)
         Dim str As String = My.Resources.AECCCGP_STR_CLOSURE_SUMMARY & _
                ": 1 in {0:f0}, {1:f3}, {2}, " & My.Resources.AECCCGP_STR_NORTHING & _
                "{3:f4}, " & My.Resources.AECCCGP_STR_EASTING & "{4:f4}, " & My.Resources.AECCCGP_STR_PERIMETER & " {5:F3}."

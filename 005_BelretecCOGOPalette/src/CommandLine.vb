@@ -184,14 +184,19 @@ Public Class CommandLine
                     datarow.eAngleType = AngleType.eDeflectionAngle
             End Select
             ' The prompt is rebuilt so the message and keywords match the newly chosen angle type.
-            Call InputLineAngleDistance(datarow)
+            Return InputLineAngleDistance(datarow)
         ElseIf ptAng.Status = PromptStatus.Other Then
             ' The text is parsed according to the row's current angle type.
             If Util.GetAngleFromString(ptAng.StringResult, dDir, datarow.eAngleType) Then
                 angString = ptAng.StringResult
             End If
-        ElseIf ptAng.Status = PromptStatus.OK Then
-            dDir = ptAng.Value
+        End If
+        ' A typed angle text, or an angle value written as a bearing, goes on to the distance.
+        If ptAng.Status = PromptStatus.OK OrElse angString <> "" Then
+            If ptAng.Status = PromptStatus.OK Then
+                dDir = ptAng.Value
+                angString = Util.AngleToBearing(dDir, 3)
+            End If
 
             Dim pPtDisOpts As PromptDistanceOptions
             pPtDisOpts = New PromptDistanceOptions(My.Resources.AECCCGP_STR_DISTANCE)

@@ -595,6 +595,26 @@ Friend Class DataGridPage
     End Sub
 
     Private Sub TSM_CommandLine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSM_CommandLine.Click
+        ' The selected row's direction and distance come from the command line, from the end point
+        ' and direction of the row above.
+        Dim currentRow As DataGridViewRow = getSingleSeletedRow()
+        If currentRow Is Nothing OrElse currentRow.Index = 0 Then Return
+        Dim aboveRow As DataGridViewRow = DataEntryGrid.Rows(currentRow.Index - 1)
+        Dim abovePt As Point3d? = Util.StringToPoint(CStr(aboveRow.Cells(15).Value))
+        If abovePt Is Nothing Then
+            MessageBox.Show(My.Resources.AECCCGP_MSG_ABOVE_ROW_NOT_COMPLETE,
+                           My.Resources.AECCCGP_STR_COGO_EDITOR, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return
+        End If
+        Dim input As New DataRow With {.lastPoint = abovePt.Value, .lastAngle = Val(aboveRow.Cells(16).Value)}
+        paletteSetInterimHide()
+        If CommandLine.InputLine(input) AndAlso CommandLine.g_lastSide = Side.eLeft Then
+            currentRow.Cells(1).Value = input.sAngleString
+            currentRow.Cells(3).Value = input.sDistanceString
+            currentRow.Cells(5).Value = Nothing
+            drawTraverse(True, True)
+        End If
+        paletteSetStopInterimHide()
     End Sub
 
     Sub mCheckedListBox_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStripRow.ItemClicked
@@ -635,8 +655,8 @@ Friend Class DataGridPage
         ' Both branches ask the same question. A chord distance changes only how the "No" answer
         ' is computed.
         If theChordDist > 0 Then
-            If MessageBox.Show(My.Resources.AECCCGP_STR_CAPTION_HOLD_RADIUS,
-                 My.Resources.AECCCGP_STR_HOLD_RADIUS_OR_ANGLE,
+            If MessageBox.Show(My.Resources.AECCCGP_STR_HOLD_RADIUS_OR_ANGLE,
+                 My.Resources.AECCCGP_STR_CAPTION_HOLD_RADIUS,
              MessageBoxButtons.YesNo) = System.Windows.Forms.DialogResult.Yes Then
                 ' Holding the radius, Δ = arc length / radius in radians. For example, 50 / 100
                 ' gives 0.5 rad, about 28.648°.
@@ -646,18 +666,17 @@ Friend Class DataGridPage
                 Util.FormatCell(row.Cells(8), False, False)
                 Util.FormatCell(row.Cells(10), False, False)
             Else
-                ' The value written to the radius cell is chord × √(2 − 2cos Δ), which equals
-                ' chord × 2·sin(Δ/2). At Δ = 60° the factor is 1, so the cell gets the chord
-                ' length.
-                theArcLen = Math.Sqrt(2.0 - 2 * Math.Cos(theSubAngle)) * theChordDist
+                ' Holding the angle, the chord is radius × √(2 − 2cos Δ), so the radius is the chord
+                ' divided by it. At Δ = 60° the factor is 1, so the radius equals the chord.
+                theArcLen = theChordDist / Math.Sqrt(2.0 - 2 * Math.Cos(theSubAngle))
                 row.Cells(8).Value = Util.DistanceToString(theArcLen)
                 Util.FormatCell(row.Cells(8), True, False)
                 Util.FormatCell(row.Cells(9), False, False)
                 Util.FormatCell(row.Cells(10), False, False)
             End If
         Else
-            If MessageBox.Show(My.Resources.AECCCGP_STR_CAPTION_HOLD_RADIUS,
-                 My.Resources.AECCCGP_STR_HOLD_RADIUS_OR_ANGLE,
+            If MessageBox.Show(My.Resources.AECCCGP_STR_HOLD_RADIUS_OR_ANGLE,
+                 My.Resources.AECCCGP_STR_CAPTION_HOLD_RADIUS,
              MessageBoxButtons.YesNo) = System.Windows.Forms.DialogResult.Yes Then
                 theDelAngle = theArcLen / theRadius
                 row.Cells(9).Value = Util.RadianAngleToDegreeString(theDelAngle, 3)
@@ -766,7 +785,7 @@ Friend Class DataGridPage
             Dim fileInfo As New FileInfo(sFilePath)
             Dim extension As String = fileInfo.Extension
 
-            If extension = FILE_EXT_TRVX Then
+            If extension.ToLower() = FILE_EXT_TRVX Then
                 importFromTrvx(sFilePath)
             Else
                 Dim sr As New StreamReader(sFilePath)

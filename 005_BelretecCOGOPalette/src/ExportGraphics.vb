@@ -39,7 +39,7 @@ Public Class ExportGraphics
             End If
             ' Cell 15 holds the row's computed point; rows whose text does not parse to a point
             ' are skipped.
-            curPt = Util.StringToPoint2d(row.Cells(15).Value.ToString())
+            curPt = Util.StringToPoint2d(CStr(row.Cells(15).Value))
             If Not curPt.HasValue Then
                 Continue For
             End If
@@ -195,7 +195,8 @@ Public Class ExportGraphics
             If row.IsNewRow Then
                 Continue For
             End If
-            Dim strPt As String = row.Cells(15).Value.ToString()
+            Dim strPt As String = CStr(row.Cells(15).Value)
+            If Util.StringToPoint(strPt) Is Nothing Then Continue For
             Dim pt As Point3d = Util.StringToPoint(strPt).Value
             ptItemList.Add(New PointItem(pt, row.Index))
         Next

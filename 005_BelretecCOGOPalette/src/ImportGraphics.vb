@@ -82,8 +82,8 @@ Public Class ImportGraphics
                 Dim endPt = arcSeg.EndPoint
                 Dim centerPt = arcSeg.Center
                 If Not arcSeg.IsClockWise Then
-                    ' Counterclockwise arcs get a leading minus sign.
-                    info = "-" + info
+                    ' Counterclockwise arcs get a negative radius, as Draw.ProcessArc reads it.
+                    arcRadius = -arcRadius
                 End If
 
                 Dim chord As New LineSegment2d(startPt, endPt)

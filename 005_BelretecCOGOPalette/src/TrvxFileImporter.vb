@@ -152,16 +152,14 @@ Friend Class TrvxFileImporter
     Private Sub importTangentCurve(ByVal tokens As String(), ByVal row As DataGridViewRow)
         row.Cells(TrvxColIndex.eSide).Value = "Arc"
         Dim sVal As String = tokens(3)
-        ' tokens(3) = "-50", tokens(4) = "12" gives R90, 50, 12. "50", "12" gives L90, 50, -12.
+        ' tokens(3) = "-50", tokens(4) = "12" gives R90, 50, 12. "50", "12" gives L90, -50, 12: a
+        ' left (counter-clockwise) arc has a negative radius, as Draw.ProcessArc reads it.
         Dim bLeft As Boolean = isNegativeValueInString(sVal)
         Dim sDirection As String = If(bLeft, "R90", "L90")
-        row.Cells(8).Value = absoluteValueInString(sVal)
+        row.Cells(8).Value = negateValueInString(sVal)
         row.Cells(7).Value = sDirection
 
         sVal = tokens(4)
-        If Not bLeft Then
-            sVal = negateValueInString(sVal)
-        End If
         row.Cells(9).Value = sVal
     End Sub
 
@@ -181,10 +179,11 @@ Friend Class TrvxFileImporter
         row.Cells(TrvxColIndex.eSide).Value = "Arc"
         row.Cells(7).Value = tokens(1)
         Dim sVal As String = tokens(3)
-        row.Cells(8).Value = sVal
+        ' The sign of tokens(3) is flipped for radial curves: a left (counter-clockwise) arc,
+        ' positive here, has a negative radius as Draw.ProcessArc reads it.
+        row.Cells(8).Value = negateValueInString(sVal)
         sVal = tokens(4)
-        ' The sign of tokens(4) is always flipped for radial curves.
-        row.Cells(9).Value = negateValueInString(sVal)
+        row.Cells(9).Value = sVal
     End Sub
 
     Private Sub importSideShot(ByVal tokens As String(), ByVal row As DataGridViewRow)

@@ -759,7 +759,7 @@ Continuing:
                         End If
                         Dim R1 As Double = iDouble * iconvertFactor
                         'Here, We try to conver any units to internal units, display the units according to Format Units in 3 digits
-                        dblDistance = R1.ToString(CInt(3))
+                        dblDistance = Math.Round(R1, 3)
                         Return True
                     End If
                 End If
@@ -784,7 +784,7 @@ Continuing:
                 End If
                 Dim R As Double = m * factor
                 'Here, We try to conver any units to internal units, display the units according to Format Units in 3 digits
-                dblDistance = R.ToString(CInt(3))
+                dblDistance = Math.Round(R, 3)
                 Return True
             End If
             strCurDistance = unifyPointToPointExpression(strCurDistance)
