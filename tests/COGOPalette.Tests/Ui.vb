@@ -1,0 +1,134 @@
+Imports System.Collections.Concurrent
+Imports System.IO
+Imports System.Threading
+Imports Autodesk.AutoCAD.ApplicationServices
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the plug-in as the host does, on one UI thread with a message loop: a drawing, the plug-in
+''' loaded, COGOPalette run once. Dialogs that open meanwhile are answered from a queue.
+''' </summary>
+Friend NotInheritable Class Ui
+    Private Shared owner As Form
+    Private Shared ReadOnly gate As New Object()
+    Private Shared ReadOnly answers As New ConcurrentQueue(Of String)()
+    Public Shared ReadOnly Output As New StringWriter()
+
+    ' Started on first use, not in a Shared Sub New: the UI thread reads these fields.
+    Private Shared Sub Start()
+        Dim started As New ManualResetEvent(False)
+        Dim form As Form = Nothing
+        Dim t As New Thread(Sub()
+                                form = New Form()
+                                Dim h As IntPtr = form.Handle
+                                Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
+                                AddHandler timer.Tick, AddressOf AnswerDialogs
+                                timer.Start()
+                                started.Set()
+                                System.Windows.Forms.Application.Run()
+                            End Sub)
+        t.IsBackground = True
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        started.WaitOne()
+        owner = form
+        Run(Sub()
+                HostSession.Out = Output
+                HostSession.Open(Nothing)
+                HostSession.LoadPlugin(GetType(Commands).Assembly)
+                HostSession.Run("COGOPalette")
+            End Sub)
+    End Sub
+
+    ''' <summary>Runs a on the UI thread; prompts it raises read the given input lines.</summary>
+    Public Shared Sub Run(ByVal a As Action, ParamArray input() As String)
+        SyncLock gate
+            If owner Is Nothing Then Start()
+        End SyncLock
+        Dim err As Exception = Nothing
+        owner.Invoke(Sub()
+                         HostSession.StartReading(New StringReader(String.Join(vbLf, input)))
+                         Try
+                             a()
+                         Catch e As Exception
+                             err = e
+                         End Try
+                     End Sub)
+        If err IsNot Nothing Then Throw New Exception("On the UI thread: " & err.ToString(), err)
+    End Sub
+
+    Public Shared Function Page() As DataGridPage
+        Return Commands.m_DataGridPage
+    End Function
+
+    ''' <summary>The next dialogs get these answers: a button text (Yes, No, OK) or, for a file dialog, a path.</summary>
+    Public Shared Sub Answer(ParamArray texts() As String)
+        For Each s As String In texts
+            answers.Enqueue(s)
+        Next
+    End Sub
+
+    Private Shared Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
+            If f Is owner OrElse Not f.Modal Then Continue For
+            Dim a As String = Nothing
+            If Not answers.TryDequeue(a) Then a = "OK"
+            Dim buttons As List(Of Button) = Controls(Of Button)(f)
+            Dim box As ComboBox = Controls(Of ComboBox)(f).FirstOrDefault()
+            If a.Contains("/") AndAlso box IsNot Nothing Then
+                box.Text = a
+                a = "Save|Open|OK"
+            End If
+            Dim b As Button = buttons.FirstOrDefault(Function(x) a.Split("|"c).Contains(x.Text.Replace("&", "")))
+            If b Is Nothing Then b = buttons.FirstOrDefault()
+            If b IsNot Nothing Then b.PerformClick() Else f.Close()
+        Next
+    End Sub
+
+    Private Shared Function Controls(Of T As Control)(ByVal c As Control) As List(Of T)
+        Dim found As New List(Of T)
+        For Each child As Control In c.Controls
+            If TypeOf child Is T Then found.Add(DirectCast(child, T))
+            found.AddRange(Controls(Of T)(child))
+        Next
+        Return found
+    End Function
+End Class
+
+''' <summary>What a user does in the entry grid: type into cells, as the grid's editing does.</summary>
+Friend Module Grid
+    ''' <summary>Types text into a cell of the entry grid; the next Type or Leave validates it.</summary>
+    Public Sub Type(ByVal row As Integer, ByVal col As Integer, ByVal text As String)
+        Dim g As DataGridView = Ui.Page().DataEntryGrid
+        g.CurrentCell = g.Rows(row).Cells(col)
+        g.BeginEdit(True)
+        g.EditingControl.Text = text
+        g.NotifyCurrentCellDirty(True)
+        g.EndEdit()
+    End Sub
+
+    ''' <summary>Types whole rows: side type, then column=text pairs, e.g. Rows({"Point", "5=0,0"}).</summary>
+    Public Sub Rows(ParamArray rowsText()() As String)
+        Dim g As DataGridView = Ui.Page().DataEntryGrid
+        For Each r As String() In rowsText
+            Dim i As Integer = g.NewRowIndex
+            Type(i, 0, r(0))
+            For Each pair As String In r.Skip(1)
+                Dim p() As String = pair.Split(New Char() {"="c}, 2)
+                Type(i, CInt(p(0)), p(1))
+            Next
+        Next
+        Leave()
+    End Sub
+
+    ''' <summary>Leaves the current cell, so the grid validates it.</summary>
+    Public Sub Leave()
+        Dim g As DataGridView = Ui.Page().DataEntryGrid
+        g.CurrentCell = g.Rows(g.NewRowIndex).Cells(2)
+    End Sub
+
+    Public Function Cell(ByVal row As Integer, ByVal col As Integer) As String
+        Return CStr(Ui.Page().DataEntryGrid.Rows(row).Cells(col).Value)
+    End Function
+End Module
