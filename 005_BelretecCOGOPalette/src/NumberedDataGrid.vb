@@ -42,6 +42,42 @@ Public Class NumberedDataGrid
     End Sub
 
     ''' <summary>
+    ''' Mono neither keeps the dirty state of the current cell nor raises
+    ''' CurrentCellDirtyStateChanged: keep and raise them here as .NET does.
+    ''' </summary>
+    Private bCellDirty As Boolean
+    Public Overrides Sub NotifyCurrentCellDirty(ByVal dirty As Boolean)
+        MyBase.NotifyCurrentCellDirty(dirty)
+        Dim bRaise As Boolean = bCellDirty <> dirty AndAlso MyBase.IsCurrentCellDirty <> dirty
+        bCellDirty = dirty
+        If bRaise Then OnCurrentCellDirtyStateChanged(EventArgs.Empty)
+    End Sub
+    Public Shadows ReadOnly Property IsCurrentCellDirty() As Boolean
+        Get
+            Return bCellDirty OrElse MyBase.IsCurrentCellDirty
+        End Get
+    End Property
+    ''' <summary>
+    ''' Mono also raises CellValidated before it commits the edited value: hold it back until the
+    ''' edit has ended, when .NET has the value committed.
+    ''' </summary>
+    Private heldValidated As DataGridViewCellEventArgs
+    Protected Overrides Sub OnCellValidated(ByVal e As DataGridViewCellEventArgs)
+        If IsCurrentCellInEditMode Then
+            heldValidated = e
+        Else
+            MyBase.OnCellValidated(e)
+        End If
+    End Sub
+    Protected Overrides Sub OnCellEndEdit(ByVal e As DataGridViewCellEventArgs)
+        bCellDirty = False
+        MyBase.OnCellEndEdit(e)
+        Dim held As DataGridViewCellEventArgs = heldValidated
+        heldValidated = Nothing
+        If held IsNot Nothing Then MyBase.OnCellValidated(held)
+    End Sub
+
+    ''' <summary>
     ''' Add numbers to the row header 
     ''' </summary>
     ''' <param name="e"></param>

@@ -103,6 +103,7 @@ Friend Module Grid
         Dim g As DataGridView = Ui.Page().DataEntryGrid
         g.CurrentCell = g.Rows(row).Cells(col)
         g.BeginEdit(True)
+        If g.EditingControl Is Nothing Then Return ' a read-only cell takes no typing
         g.EditingControl.Text = text
         g.NotifyCurrentCellDirty(True)
         g.EndEdit()
@@ -125,7 +126,7 @@ Friend Module Grid
     ''' <summary>Leaves the current cell, so the grid validates it.</summary>
     Public Sub Leave()
         Dim g As DataGridView = Ui.Page().DataEntryGrid
-        g.CurrentCell = g.Rows(g.NewRowIndex).Cells(2)
+        g.CurrentCell = g.Rows(0).Cells(2)
     End Sub
 
     Public Function Cell(ByVal row As Integer, ByVal col As Integer) As String
