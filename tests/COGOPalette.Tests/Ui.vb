@@ -14,6 +14,8 @@ Friend NotInheritable Class Ui
     Private Shared ReadOnly gate As New Object()
     Private Shared ReadOnly answers As New ConcurrentQueue(Of String)()
     Public Shared ReadOnly Output As New StringWriter()
+    ' Each dialog answered: its caption and text.
+    Public Shared ReadOnly Dialogs As New List(Of String)()
 
     ' Started on first use, not in a Shared Sub New: the UI thread reads these fields.
     Private Shared Sub Start()
@@ -72,16 +74,22 @@ Friend NotInheritable Class Ui
     Private Shared Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
         For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
             If f Is owner OrElse Not f.Modal Then Continue For
-            Dim a As String = Nothing
-            If Not answers.TryDequeue(a) Then a = "OK"
+            Dialogs.Add(f.Text & ": " & String.Join(" ", Controls(Of Label)(f).Select(Function(x) x.Text)))
             Dim buttons As List(Of Button) = Controls(Of Button)(f)
-            Dim box As ComboBox = Controls(Of ComboBox)(f).FirstOrDefault()
-            If a.Contains("/") AndAlso box IsNot Nothing Then
+            Dim box As ComboBox = Controls(Of ComboBox)(f).FirstOrDefault(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown)
+            Dim a As String = Nothing
+            answers.TryPeek(a)
+            If box IsNot Nothing Then
+                ' A file dialog takes the next path.
+                answers.TryDequeue(a)
                 box.Text = a
-                a = "Save|Open|OK"
+                a = "Save|Open"
+            ElseIf a Is Nothing OrElse a.Contains("/") Then
+                a = "OK|Yes"
+            Else
+                answers.TryDequeue(a)
             End If
             Dim b As Button = buttons.FirstOrDefault(Function(x) a.Split("|"c).Contains(x.Text.Replace("&", "")))
-            If b Is Nothing Then b = buttons.FirstOrDefault()
             If b IsNot Nothing Then b.PerformClick() Else f.Close()
         Next
     End Sub
