@@ -1,7 +1,7 @@
 Imports Autodesk.AutoCAD.DatabaseServices
 
 Public Class EntryJobTests
-    Private Shared Function Pt(ByVal s As String) As String
+    Friend Shared Function Pt(ByVal s As String) As String
         Dim p As Point3d = Util.StringToPoint(s).Value
         Return String.Format("{0:f3},{1:f3}", p.X, p.Y)
     End Function

@@ -1,0 +1,44 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.Civil.DatabaseServices
+
+Public Class DrawingJobTests
+    ''' <summary>The entities of a kind in the drawing's model space.</summary>
+    Private Shared Function InDrawing(Of T As Entity)() As List(Of T)
+        Dim db As Database = Util.CurrentDoc.Database
+        Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Dim ms = DirectCast(tr.GetObject(DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
+            Return ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of T).ToList()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub CreateFromPolylineThenAddPolylineAndCogoPoints()
+        Dim handle As String = Nothing
+        Ui.Run(Sub()
+                   ' A line east, then a counter-clockwise quarter arc (bulge tan(22.5 deg)) north.
+                   Dim pl As New Polyline()
+                   pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
+                   pl.AddVertexAt(1, New Point2d(100, 0), Math.Tan(Math.PI / 8), 0, 0)
+                   pl.AddVertexAt(2, New Point2d(100, 100), 0, 0, 0)
+                   Util.CommitEnt(pl)
+                   handle = pl.Handle.ToString()
+               End Sub)
+        Dim rows() As String = Nothing, points As Integer, plines As Integer, numbered As String = Nothing
+        Ui.Run(Sub()
+                   Ui.Page().CreateFromPolyline.PerformClick()
+                   rows = {Cell(0, 5), Cell(1, 1) & " " & Cell(1, 3), Cell(2, 7) & " " & Cell(2, 8) & " " & Cell(2, 9), Cell(2, 10), EntryJobTests.Pt(Cell(2, 15))}
+                   Grid.Rows({"Line", "1=N"}) ' a row without a computed point
+                   points = InDrawing(Of CogoPoint)().Count
+                   plines = InDrawing(Of Polyline)().Count
+                   Ui.Page().AddPolylineButton.PerformClick()
+                   Ui.Page().AddCogoPointsButton.PerformClick()
+                   points = InDrawing(Of CogoPoint)().Count - points
+                   plines = InDrawing(Of Polyline)().Count - plines
+                   numbered = Cell(2, 13)
+               End Sub, handle)
+        Assert.Equal({"0.0000, 0.0000", "E 100.000", "N 45°00'00"" W -70.711 90°00'00""", "111.073", "100.000,100.000"}, rows)
+        Assert.Equal(1, plines)
+        Assert.Equal(3, points)
+        Assert.False(String.IsNullOrEmpty(numbered))
+    End Sub
+End Class
