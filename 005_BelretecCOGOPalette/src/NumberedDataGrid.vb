@@ -69,6 +69,15 @@ Public Class NumberedDataGrid
             MyBase.OnCellValidated(e)
         End If
     End Sub
+    ''' <summary>
+    ''' Mono makes the new row a row of its own only after its first edit, when the page has set up
+    ''' the row for the type it read back as Nothing: announce the row again when the user has
+    ''' added it (e.Row is then the next new row).
+    ''' </summary>
+    Protected Overrides Sub OnUserAddedRow(ByVal e As DataGridViewRowEventArgs)
+        MyBase.OnUserAddedRow(e)
+        If e.Row.Index > 0 Then OnRowsAdded(New DataGridViewRowsAddedEventArgs(e.Row.Index - 1, 1))
+    End Sub
     Protected Overrides Sub OnCellEndEdit(ByVal e As DataGridViewCellEventArgs)
         bCellDirty = False
         MyBase.OnCellEndEdit(e)
