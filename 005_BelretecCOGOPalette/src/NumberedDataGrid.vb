@@ -78,6 +78,14 @@ Public Class NumberedDataGrid
         MyBase.OnUserAddedRow(e)
         If e.Row.Index > 0 Then OnRowsAdded(New DataGridViewRowsAddedEventArgs(e.Row.Index - 1, 1))
     End Sub
+    ''' <summary>
+    ''' Mono takes out and puts back its new row while it binds the grid, and raises RowsRemoved
+    ''' for it: no row of the user's is gone then, so the event is not passed on.
+    ''' </summary>
+    Protected Overrides Sub OnRowsRemoved(ByVal e As DataGridViewRowsRemovedEventArgs)
+        If AllowUserToAddRows AndAlso NewRowIndex < 0 Then Return
+        MyBase.OnRowsRemoved(e)
+    End Sub
     Protected Overrides Sub OnCellEndEdit(ByVal e As DataGridViewCellEventArgs)
         bCellDirty = False
         MyBase.OnCellEndEdit(e)
