@@ -13,14 +13,15 @@ Public Class FileJobTests
     Public Sub TrvxImportThenTrv2SaveAndOpenGiveTheSameTraverse()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "cogo-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
-        ' Upper-case extension; a left tangent curve of radius 50 turning 90 degrees.
-        File.WriteAllLines(Path.Combine(dir, "T.TRVX"), {"Traverse Data", "1000,1000", "1100,1000", "Rotation", "0", "L,E,100,,,,", "T,,,50,90,,"})
+        ' Upper-case extension; a left tangent curve, then a left radial curve (centre west), each
+        ' of radius 50 turning 90 degrees.
+        File.WriteAllLines(Path.Combine(dir, "T.TRVX"), {"Traverse Data", "1000,1000", "1100,1000", "Rotation", "0", "L,E,100,,,,", "T,,,50,90,,", "R,W,,50,90,,"})
         Dim imported As String = Nothing, reopened As String = Nothing, arcEnd As String = Nothing
         Ui.Run(Sub()
                    Ui.Answer(Path.Combine(dir, "T.TRVX"))
                    Ui.Page().OpenButton.PerformClick()
                    imported = Inputs()
-                   arcEnd = Cell(2, 15)
+                   arcEnd = Cell(2, 15) & " " & EntryJobTests.Pt(Cell(3, 15))
                    Ui.Answer(Path.Combine(dir, "T.trv2"))
                    Ui.Page().SaveAsButton.PerformClick()
                    Ui.Page().NewButton.PerformClick()
@@ -28,8 +29,8 @@ Public Class FileJobTests
                    Ui.Page().OpenButton.PerformClick()
                    reopened = Inputs()
                End Sub)
-        Assert.Equal("Point|||1000,1000|||||1000,1000" & vbLf & "Line|E|100||||||" & vbLf & "Arc||||L90|-50|90|78.540|" & vbLf & "Point|||1100,1000|||||1100,1000" & vbLf, imported)
-        Assert.Equal("1150,1050", arcEnd)
+        Assert.Equal("Point|||1000,1000|||||1000,1000" & vbLf & "Line|E|100||||||" & vbLf & "Arc||||L90|-50|90|78.540|" & vbLf & "Arc||||W|-50|90|78.540|" & vbLf & "Point|||1100,1000|||||1100,1000" & vbLf, imported)
+        Assert.Equal("1150,1050 1100.000,1100.000", arcEnd)
         Assert.Equal(imported, reopened)
     End Sub
 End Class
