@@ -17,3 +17,16 @@ Public Class EntryJobTests
         Assert.Equal({"1070.711,1070.711", "N 45°00'00"" E", "100.000", "2.3561", "1106.066,1035.355", "S 45°00'00"" E"}, c)
     End Sub
 End Class
+
+Public Class ArcAndSideShotTests
+    <Fact>
+    Public Sub ChordArcAndSideShotDoNotMoveTheNextLegsStart()
+        Dim c() As String = Nothing
+        Ui.Run(Sub()
+                   Ui.Page().NewButton.PerformClick()
+                   Grid.Rows({"Point", "5=0,0"}, {"Arc", "1=E", "3=100", "8=100"}, {"Side Shot", "1=N", "3=50"}, {"Line", "1=S", "3=10"})
+                   c = {Cell(1, 7), Cell(1, 9), Cell(1, 10), EntryJobTests.Pt(Cell(2, 15)), EntryJobTests.Pt(Cell(3, 15))}
+               End Sub)
+        Assert.Equal({"S 30°00'00"" E", "60°00'00""", "104.720", "100.000,50.000", "100.000,-10.000"}, c)
+    End Sub
+End Class
