@@ -58,6 +58,18 @@ Public Class NumberedDataGrid
         End Get
     End Property
     ''' <summary>
+    ''' Mono changes a check box cell at the click without the dirty notice .NET gives then:
+    ''' give it, so the page handles the click as under .NET.
+    ''' </summary>
+    Protected Overrides Sub OnCellContentClick(ByVal e As DataGridViewCellEventArgs)
+        MyBase.OnCellContentClick(e)
+        If bCellDirty OrElse CurrentCell Is Nothing OrElse Not TypeOf CurrentCell Is DataGridViewCheckBoxCell Then Return
+        If CurrentCell.RowIndex <> e.RowIndex OrElse CurrentCell.ColumnIndex <> e.ColumnIndex Then Return
+        NotifyCurrentCellDirty(True)
+        NotifyCurrentCellDirty(False)
+    End Sub
+
+    ''' <summary>
     ''' Mono also raises CellValidated before it commits the edited value: hold it back until the
     ''' edit has ended, when .NET has the value committed.
     ''' </summary>
