@@ -632,14 +632,14 @@ Partial Class BalancePage
         Dim entryGrid As DataGridView = Commands.m_DataGridPage.DataEntryGrid
         Dim entryRow As DataGridViewRow = entryGrid.Rows(index)
         ' Deltas compare original with balanced coordinates. Original direction and distance are
-        ' read from entry-grid cells 2 and 4, not from the eOrg columns.
+        ' the row's eOrg columns (for a radial arc its radial legs, not the entry row's chord).
         Dim pt1 As Point3d = StringToPoint(row.Cells(cTrvIndex.eOrgXY).Value).Value
         Dim pt2 As Point3d = StringToPoint(row.Cells(cTrvIndex.eXY).Value).Value
         Dim v As Vector3d = pt1.GetVectorTo(pt2)
 
         Dim originalBearing As Double
         Dim originalAngle As AngleType = AngleType.eBearing
-        Dim value As String = entryRow.Cells(2).Value
+        Dim value As String = row.Cells(cTrvIndex.eOrgDirection).Value
 
         GetAngleFromString(value, originalBearing, originalAngle)
 
@@ -648,7 +648,7 @@ Partial Class BalancePage
         Dim balancedAngle As AngleType = AngleType.eBearing
         GetAngleFromString(value, balancedBearing, balancedAngle)
         Dim originlDistance As Double
-        GetDistance(entryRow.Cells(4).Value, originlDistance)
+        GetDistance(row.Cells(cTrvIndex.eOrgDistance).Value, originlDistance)
         Dim balancedDistance As Double
         GetDistance(row.Cells(cTrvIndex.eDistance).Value, balancedDistance)
         row.Cells(cTrvIndex.eDeltaX).Value = String.Format("{0:f4}", v.X)

@@ -57,4 +57,22 @@ Public Class BalanceTests
                End Sub)
         Assert.Equal("90°00'00.0"" 90°00'00.0"" 90°00'00.0""", angles)
     End Sub
+
+    <Fact>
+    Public Sub DeltasOfARadialArcThatIsNotAdjusted()
+        Dim deltas As String = Nothing
+        Ui.Run(Sub()
+                   Ui.Page().NewButton.PerformClick()
+                   Grid.Rows({"Point", "5=0,0"}, {"Arc", "7=L90", "8=-50", "9=90"}, {"Line", "1=N", "3=10"})
+                   Page().RefreshButton.PerformClick()
+                   Dim g As DataGridView = Page().TraverseGrid
+                   g.CurrentCell = g.Rows(g.RowCount - 2).Cells(BalancePage.cTrvIndex.eControl)
+                   g.BeginEdit(True)
+                   g.EditingControl.Text = Cell(2, 15)
+                   g.EndEdit()
+                   Page().BalanceDropDown.SelectedIndex = 1
+                   deltas = String.Join(" ", {1, 2}.Select(Function(r) BCell(r, BalancePage.cTrvIndex.eDeltaDir) & "/" & BCell(r, BalancePage.cTrvIndex.eDeltaDist)))
+               End Sub)
+        Assert.Equal("0° 00' 00""/0.000 0° 00' 00""/0.000", deltas)
+    End Sub
 End Class
