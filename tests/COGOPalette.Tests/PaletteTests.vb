@@ -12,7 +12,27 @@ Public Class PaletteTests
         Assert.Equal("Entry,Balance", pages)
         Assert.True(Commands.PaletteVisible)
     End Sub
+
+    <Fact>
+    Public Sub ClosingThePaletteAsksToSaveAndNoBringsItBack()
+        Dim states As New List(Of Boolean)
+        Ui.Run(Sub()
+                   Ui.Page().NewButton.PerformClick()
+                   Grid.Rows({"Point", "5=0,0"}, {"Line", "1=N", "3=10"})
+                   Dim palette As Form = System.Windows.Forms.Application.OpenForms.Cast(Of Form).First(Function(f) f.Text = "COGO Editor")
+                   Ui.Dialogs.Clear()
+                   Ui.Answer("No")
+                   palette.Close()
+                   states.Add(Commands.PaletteVisible)
+                   ' The next command runs what the page sent: internalRecallCOGOPalette.
+                   Autodesk.AutoCAD.ApplicationServices.HostSession.Run("ShowProdPackAboutBox")
+                   states.Add(Commands.PaletteVisible)
+               End Sub)
+        Assert.Equal({False, True}, states)
+        Assert.Equal("Close COGO Editor: ", Ui.Dialogs.First())
+    End Sub
 End Class
+
 
 Public Class UtilTests
     <Fact>
