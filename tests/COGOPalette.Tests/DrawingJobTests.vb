@@ -41,4 +41,24 @@ Public Class DrawingJobTests
         Assert.Equal(3, points)
         Assert.False(String.IsNullOrEmpty(numbered))
     End Sub
+
+    <Fact>
+    Public Sub RowMenuDeletesWithItsCogoPointAndMovesRows()
+        Dim c() As String = Nothing, gone As Boolean
+        Ui.Run(Sub()
+                   Ui.Page().NewButton.PerformClick()
+                   Grid.Rows({"Point", "5=500,500"}, {"Line", "1=N", "3=10"}, {"Line", "1=E", "3=20"}, {"Line", "1=S", "3=30"})
+                   Ui.Page().AddCogoPointsButton.PerformClick()
+                   Dim handle As Long = CLng(Cell(1, 14))
+                   Dim g As DataGridView = Ui.Page().DataEntryGrid
+                   g.ClearSelection() : g.Rows(1).Selected = True
+                   Ui.Page().DeleteRowToolStripMenuItem.PerformClick()
+                   gone = Util.CurrentDoc.Database.GetObjectId(False, New Handle(handle), 0).IsErased
+                   g.ClearSelection() : g.Rows(2).Selected = True
+                   Ui.Page().MoveUpToolStripMenuItem.PerformClick()
+                   c = {Cell(1, 1), EntryJobTests.Pt(Cell(1, 15)), Cell(2, 1), EntryJobTests.Pt(Cell(2, 15))}
+               End Sub)
+        Assert.True(gone)
+        Assert.Equal({"S", "500.000,470.000", "E", "520.000,470.000"}, c)
+    End Sub
 End Class
