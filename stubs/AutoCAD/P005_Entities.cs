@@ -26,7 +26,6 @@ namespace Autodesk.AutoCAD.Runtime
         static readonly Dictionary<Type, RXClass> classes = new Dictionary<Type, RXClass>();
         RXClass(Type type) { Type = type; }
         internal Type Type { get; }
-        public string Name => Type.Name;
         internal static RXClass Of(Type type)
         {
             lock (classes)

@@ -90,9 +90,5 @@ namespace Autodesk.AutoCAD.Windows
                 StateChanged?.Invoke(this, new PaletteSetStateEventArgs(value ? StateEventIndex.Show : StateEventIndex.Hide));
             }
         }
-
-        /// <summary>The names of the pages, in tab order (for the host program and tests).</summary>
-        internal string[] PageNames { get { var n = new string[tabs.TabPages.Count]; for (int i = 0; i < n.Length; i++) n[i] = tabs.TabPages[i].Text; return n; } }
-        internal TabControl Tabs => tabs;
     }
 }
