@@ -47,14 +47,20 @@ namespace TelsaraServer
             return reply;
         }
 
+        /// <summary>The item of that id, or 404.</summary>
+        private static JObject Find(Dictionary<string, JObject> items, string kind, string id)
+        {
+            JObject item;
+            if (!items.TryGetValue(id, out item))
+            {
+                throw new HttpError(404, kind + " " + id + " does not exist");
+            }
+            return item;
+        }
+
         private JObject Worker(string id)
         {
-            JObject worker;
-            if (!_workers.TryGetValue(id, out worker))
-            {
-                throw new HttpError(404, "worker " + id + " does not exist");
-            }
-            return worker;
+            return Find(_workers, "worker", id);
         }
 
         /// <summary>409 once the worker has reported itself stopped; else takes its new state and statistics.</summary>
@@ -110,11 +116,7 @@ namespace TelsaraServer
 
         private JObject UpdateChannelMetadata(Call call, string id)
         {
-            JObject channel;
-            if (!_channels.TryGetValue(id, out channel))
-            {
-                throw new HttpError(404, "channel " + id + " does not exist");
-            }
+            JObject channel = Find(_channels, "channel", id);
             JToken metadata = ParseJson(call.Param("channel-metadata")) ?? throw new HttpError(406, "channel-metadata parameter required");
             channel["metadata"] = metadata;
             JObject reply = Success();
@@ -146,22 +148,12 @@ namespace TelsaraServer
 
         private JObject GetAction(string id)
         {
-            JObject action;
-            if (!_actions.TryGetValue(id, out action))
-            {
-                throw new HttpError(404, "action " + id + " does not exist");
-            }
-            return action;
+            return Find(_actions, "action", id);
         }
 
         private JObject Provisioner(string id)
         {
-            JObject provisioner;
-            if (!_provisioners.TryGetValue(id, out provisioner))
-            {
-                throw new HttpError(404, "provisioner " + id + " does not exist");
-            }
-            return provisioner;
+            return Find(_provisioners, "provisioner", id);
         }
 
         private JObject UpdateProvisioner(Call call, string id)
