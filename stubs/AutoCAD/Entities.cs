@@ -110,24 +110,35 @@ namespace Autodesk.AutoCAD.DatabaseServices
         protected internal override void ReadJson(JObject j)
         {
             base.ReadJson(j);
-            points.Clear(); bulges.Clear();
-            foreach (JToken v in (JArray)j["vertices"] ?? new JArray())
-            {
-                points.Add(new Point2d((double)v[0], (double)v[1]));
-                bulges.Add(((JArray)v).Count > 2 ? (double)v[2] : 0);
-            }
-            closed = (bool?)j["closed"] ?? false;
+            closed = ReadVertices(j, points, bulges);
             elevation = (double?)j["elevation"] ?? 0;
         }
 
         protected internal override void WriteJson(JObject j)
         {
             base.WriteJson(j);
+            WriteVertices(j, points, bulges, closed);
+            if (elevation != 0) j["elevation"] = elevation;
+        }
+
+        /// <summary>Reads "vertices" ([x, y, bulge] each) into the lists; returns "closed".</summary>
+        internal static bool ReadVertices(JObject j, List<Point2d> points, List<double> bulges)
+        {
+            points.Clear(); bulges.Clear();
+            foreach (JToken v in (JArray)j["vertices"] ?? new JArray())
+            {
+                points.Add(new Point2d((double)v[0], (double)v[1]));
+                bulges.Add(((JArray)v).Count > 2 ? (double)v[2] : 0);
+            }
+            return (bool?)j["closed"] ?? false;
+        }
+
+        internal static void WriteVertices(JObject j, List<Point2d> points, List<double> bulges, bool closed)
+        {
             var a = new JArray();
             for (int i = 0; i < points.Count; i++) a.Add(new JArray(points[i].X, points[i].Y, bulges[i]));
             j["vertices"] = a;
             j["closed"] = closed;
-            if (elevation != 0) j["elevation"] = elevation;
         }
     }
 }

@@ -175,21 +175,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
         protected internal override void ReadJson(JObject j)
         {
             base.ReadJson(j);
-            points.Clear(); bulges.Clear();
-            foreach (JToken v in (JArray)j["vertices"] ?? new JArray())
-            {
-                points.Add(new Point2d((double)v[0], (double)v[1]));
-                bulges.Add(((JArray)v).Count > 2 ? (double)v[2] : 0);
-            }
-            Closed = (bool?)j["closed"] ?? false;
+            Closed = Polyline.ReadVertices(j, points, bulges);
         }
         protected internal override void WriteJson(JObject j)
         {
             base.WriteJson(j);
-            var a = new JArray();
-            for (int i = 0; i < points.Count; i++) a.Add(new JArray(points[i].X, points[i].Y, bulges[i]));
-            j["vertices"] = a;
-            j["closed"] = Closed;
+            Polyline.WriteVertices(j, points, bulges, Closed);
         }
     }
 
