@@ -275,6 +275,20 @@ namespace Autodesk.AutoCAD.EditorInput
             }
         }
 
+        /// <summary>The two points a typed point gives to a distance or angle prompt: from the base point to it, or,
+        /// without a base point, from it to a second point asked for. Null after Cancel, false for an invalid second point.</summary>
+        private bool? PointPair(bool useBasePoint, Point3d basePoint, ref Point3d p, out Point3d from)
+        {
+            from = basePoint;
+            if (useBasePoint) return true;
+            from = p;
+            string second = Ask("Specify second point");
+            if (IsCancel(second)) return null;
+            if (TryPoint(second, out p)) return true;
+            WriteNote("Invalid point.");
+            return false;
+        }
+
         public PromptDoubleResult GetDistance(string message) => GetDistance(new PromptDistanceOptions(message));
 
         /// <summary>A number, or a point: the distance from the base point (or from a second point asked for).</summary>
@@ -295,14 +309,9 @@ namespace Autodesk.AutoCAD.EditorInput
                 double d;
                 if (TryPoint(line, out Point3d p))
                 {
-                    Point3d from = options.BasePoint;
-                    if (!options.UseBasePoint)
-                    {
-                        from = p;
-                        string second = Ask("Specify second point");
-                        if (IsCancel(second)) return new PromptDoubleResult(PromptStatus.Cancel, null, 0);
-                        if (!TryPoint(second, out p)) { WriteNote("Invalid point."); continue; }
-                    }
+                    bool? pair = PointPair(options.UseBasePoint, options.BasePoint, ref p, out Point3d from);
+                    if (pair == null) return new PromptDoubleResult(PromptStatus.Cancel, null, 0);
+                    if (pair == false) continue;
                     d = options.Only2d ? new Point2d(from.X, from.Y).GetDistanceTo(new Point2d(p.X, p.Y)) : from.DistanceTo(p);
                 }
                 else if (!TryNumber(line, out d)) { WriteNote("Requires numeric distance or two points."); continue; }
@@ -333,14 +342,9 @@ namespace Autodesk.AutoCAD.EditorInput
                 double a;
                 if (TryPoint(line, out Point3d p))
                 {
-                    Point3d from = options.BasePoint;
-                    if (!options.UseBasePoint)
-                    {
-                        from = p;
-                        string second = Ask("Specify second point");
-                        if (IsCancel(second)) return new PromptDoubleResult(PromptStatus.Cancel, null, 0);
-                        if (!TryPoint(second, out p)) { WriteNote("Invalid point."); continue; }
-                    }
+                    bool? pair = PointPair(options.UseBasePoint, options.BasePoint, ref p, out Point3d from);
+                    if (pair == null) return new PromptDoubleResult(PromptStatus.Cancel, null, 0);
+                    if (pair == false) continue;
                     a = new Vector2d(p.X - from.X, p.Y - from.Y).Angle;
                 }
                 else if (!TryAngle(line, out a))
