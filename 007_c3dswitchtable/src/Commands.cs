@@ -40,8 +40,10 @@ namespace c3d_switchtable
         [CommandMethod("c3d_switchtable")]
         public static void at1()
         {
-            CreateTable form = new CreateTable();
-            form.ShowDialog();
+            using (CreateTable form = new CreateTable())
+            {
+                form.ShowDialog();
+            }
         }
 
         public static List<short> colors = new List<short> { -1, -2, 1, 2, 3, 4, 5, 6, 7, -3 };

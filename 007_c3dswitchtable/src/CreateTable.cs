@@ -88,10 +88,11 @@ namespace c3d_switchtable
         {
             using (EditTable form = new EditTable())
             {
-                form.m_cSelXMLNode = comboBoxPreset.Text;
+                string chosen = comboBoxPreset.Text;
+                form.m_cSelXMLNode = chosen;
                 DialogResult res = form.ShowDialog(this);
                 Functions.RefreshTableList(comboBoxPreset);
-                int i = comboBoxPreset.FindStringExact(res == DialogResult.OK ? form.m_cSelXMLNode : comboBoxPreset.Text);
+                int i = comboBoxPreset.FindStringExact(res == DialogResult.OK ? form.m_cSelXMLNode : chosen);
                 if (i > -1) comboBoxPreset.SelectedIndex = i;
             }
         }

@@ -753,9 +753,9 @@ namespace c3d_switchtable
                                     if (stoids != null)
                                     {
                                         // Each stored handle is turned back into an id. Handles
-                                        // that fail to parse or resolve are skipped, so the
-                                        // rebuilt table lists only the turnouts that can still be
-                                        // found.
+                                        // that fail to parse or resolve, or whose turnout is
+                                        // erased, are skipped, so the rebuilt table lists only the
+                                        // turnouts that can still be found.
                                         string[] hds = ((string)stoids).Split(';');
                                         foreach (var asd in hds)
                                         {
@@ -764,7 +764,7 @@ namespace c3d_switchtable
                                             {
                                                 h = new Handle(long.Parse(asd, System.Globalization.NumberStyles.AllowHexSpecifier));
                                                 id = Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase.GetObjectId(false, h, 0);
-                                                oids.Add(id);
+                                                if (!id.IsErased) oids.Add(id);
                                             }
                                             catch { }
                                         }

@@ -8,6 +8,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using c3d_switchtable;
 using Xunit;
+using Application = System.Windows.Forms.Application;
 
 namespace SwitchTable.Tests
 {
@@ -80,6 +81,19 @@ namespace SwitchTable.Tests
         }
 
         [Fact]
+        public void ErasedPickedTurnout_DropsOutOfPickedTable_EachTableOnce()
+        {
+            RunDialog(f => { }, "10,200");
+            RunDialog(f => Find<Button>(f, "btnPick").PerformClick(), "0,-5", "300,5", "0,0");
+            HostSession.Run("ERASE", "31", "");
+
+            Table[] t = Tables();
+            Assert.Equal(2, t.Length);
+            Assert.Equal(new[] { "W2" }, Column(t.Single(x => (int)XData(x, "SWTABLE_TYPE") == 3), "Name"));
+            Assert.Equal("30", XData(t.Single(x => (int)XData(x, "SWTABLE_TYPE") == 3), "SWTABLE_IDS"));
+        }
+
+        [Fact]
         public void MovedAlignment_NativeCompanionRestationsTurnouts()
         {
             RunDialog(f => { }, "0,0");
@@ -142,6 +156,31 @@ namespace SwitchTable.Tests
                 doc.Load(Functions.tt_catalog);
                 Assert.Equal(new[] { "Standard" }, doc.DocumentElement.ChildNodes.Cast<XmlNode>().Select(n => n.Name));
             }
+        }
+
+        [Fact]
+        public void CancelInPresetEditor_KeepsTheChosenPreset()
+        {
+            var doc = new XmlDocument();
+            doc.Load(Functions.tt_catalog);
+            doc.DocumentElement.InnerXml += "<Yard><Attr0 name=\"Name\" proxyName=\"Name\" /></Yard>";
+            doc.Save(Functions.tt_catalog);
+            System.EventHandler cancel = null;
+            cancel = (s, e) =>
+            {
+                EditTable f = Application.OpenForms.OfType<EditTable>().FirstOrDefault(x => x.Visible);
+                if (f == null) return;
+                Application.Idle -= cancel;
+                Find<Button>(f, "button6").PerformClick();
+            };
+            RunDialog(f =>
+            {
+                Find<ComboBox>(f, "comboBoxPreset").SelectedItem = "Yard";
+                Application.Idle += cancel;
+                Find<Button>(f, "btnEdit").PerformClick();
+            }, "0,0");
+
+            Assert.Equal("Yard", XData(Tables().Single(), "SWTABLE_PRESET"));
         }
 
         [Fact]
