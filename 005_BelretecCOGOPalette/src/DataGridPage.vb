@@ -194,6 +194,9 @@ Friend Class DataGridPage
         End If
 
         Draw.Clear()
+        ' Without a current cell no edit is left open: Mono's Clear would keep a row being edited
+        ' under a stale index, which its next paint fails on.
+        DataEntryGrid.CurrentCell = Nothing
         DataEntryGrid.Rows.Clear()
         ' The picker's cell is gone after clearing, so the button is hidden.
         PickerButton.Hide()
@@ -658,9 +661,9 @@ Friend Class DataGridPage
             If MessageBox.Show(My.Resources.AECCCGP_STR_HOLD_RADIUS_OR_ANGLE,
                  My.Resources.AECCCGP_STR_CAPTION_HOLD_RADIUS,
              MessageBoxButtons.YesNo) = System.Windows.Forms.DialogResult.Yes Then
-                ' Holding the radius, Δ = arc length / radius in radians. For example, 50 / 100
-                ' gives 0.5 rad, about 28.648°.
-                theDelAngle = theArcLen / theRadius
+                ' Holding the radius, Δ = arc length / |radius| in radians (a left arc's radius is
+                ' negative). For example, 50 / 100 gives 0.5 rad, about 28.648°.
+                theDelAngle = theArcLen / Math.Abs(theRadius)
                 row.Cells(9).Value = Util.RadianAngleToDegreeString(theDelAngle, 3)
                 Util.FormatCell(row.Cells(9), True, False)
                 Util.FormatCell(row.Cells(8), False, False)
@@ -678,7 +681,7 @@ Friend Class DataGridPage
             If MessageBox.Show(My.Resources.AECCCGP_STR_HOLD_RADIUS_OR_ANGLE,
                  My.Resources.AECCCGP_STR_CAPTION_HOLD_RADIUS,
              MessageBoxButtons.YesNo) = System.Windows.Forms.DialogResult.Yes Then
-                theDelAngle = theArcLen / theRadius
+                theDelAngle = theArcLen / Math.Abs(theRadius)
                 row.Cells(9).Value = Util.RadianAngleToDegreeString(theDelAngle, 3)
                 Util.FormatCell(row.Cells(9), True, False)
                 Util.FormatCell(row.Cells(8), False, False)
@@ -781,6 +784,7 @@ Friend Class DataGridPage
 
         If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
+            DataEntryGrid.CurrentCell = Nothing ' no edit left open when the rows are cleared, as in New
             Dim sFilePath As String = dlg.FileName
             Dim fileInfo As New FileInfo(sFilePath)
             Dim extension As String = fileInfo.Extension
@@ -926,6 +930,16 @@ Friend Class DataGridPage
         Dim aType As PickableValueType = getCellPickableValueType(theCurrentCell.ColumnIndex)
         If aType = PickableValueType.eNone Then Return
 
+        ' Mono keeps no value set in the grid's new row: an edit makes it a row of its own first
+        ' (as .NET does once the picked value makes it dirty), taken out again if nothing is picked.
+        Dim addedRow As DataGridViewRow = Nothing
+        If theCurrentCell.OwningRow.IsNewRow Then
+            addedRow = theCurrentCell.OwningRow
+            DataEntryGrid.BeginEdit(False)
+            DataEntryGrid.EndEdit()
+            DataEntryGrid.CurrentCell = addedRow.Cells(theCurrentCell.ColumnIndex)
+            theCurrentCell = DataEntryGrid.CurrentCell
+        End If
         paletteSetInterimHide()
 
         Dim refreshWasNeeded As Boolean = False
@@ -944,6 +958,8 @@ Friend Class DataGridPage
             DataEntryGrid.NotifyCurrentCellDirty(True)
             DataEntryGrid.RefreshEdit()
             SendKeys.Send("{TAB}")
+        ElseIf addedRow IsNot Nothing Then
+            DataEntryGrid.Rows.Remove(addedRow)
         End If
         paletteSetStopInterimHide()
     End Sub
@@ -1054,6 +1070,7 @@ Friend Class DataGridPage
         End If
         ' The grid and file name are cleared before picking, so a cancelled or failed import
         ' leaves an empty traverse.
+        DataEntryGrid.CurrentCell = Nothing ' no edit left open when the rows are cleared, as in New
         DataEntryGrid.Rows.Clear()
         setCurrentFile("")
 
@@ -1306,8 +1323,15 @@ Friend Class DataGridPage
         ContextMenuStripShowColumn.AutoClose = True
     End Sub
 
+    Private Sub ContextMenuStripShowColumn_Closing(sender As Object, e As ToolStripDropDownClosingEventArgs) Handles ContextMenuStripShowColumn.Closing
+        ' Mono closes the column menu after an item click even with AutoClose off (a Close call
+        ' from the item's mouse-up): keep it open then, as .NET does, until Apply.
+        If Not ContextMenuStripShowColumn.AutoClose Then e.Cancel = True
+    End Sub
+
     Private Sub ShowColumnMenuItem_Apply_Click(sender As Object, e As EventArgs) Handles ShowColumnMenuItem_Apply.Click
         updateUserColumnSelection(True)
+        ContextMenuStripShowColumn.AutoClose = True
         ContextMenuStripShowColumn.Close()
 
         ContextMenuStripRow.Close()

@@ -52,6 +52,30 @@ Public Class NumberedDataGrid
         bCellDirty = dirty
         If bRaise Then OnCurrentCellDirtyStateChanged(EventArgs.Empty)
     End Sub
+    ''' <summary>
+    ''' Mono's editing controls give no dirty notice when the user types or picks in them, as
+    ''' .NET's do: give it on their TextChanged (a combo box's SelectedIndexChanged) once the
+    ''' control is set up for the cell.
+    ''' </summary>
+    Private bEditingShown As Boolean
+    Protected Overrides Sub OnCellBeginEdit(ByVal e As DataGridViewCellCancelEventArgs)
+        bEditingShown = False
+        MyBase.OnCellBeginEdit(e)
+    End Sub
+    Protected Overrides Sub OnEditingControlShowing(ByVal e As DataGridViewEditingControlShowingEventArgs)
+        MyBase.OnEditingControlShowing(e)
+        RemoveHandler e.Control.TextChanged, AddressOf EditingControl_Changed
+        AddHandler e.Control.TextChanged, AddressOf EditingControl_Changed
+        Dim combo As ComboBox = TryCast(e.Control, ComboBox)
+        If combo IsNot Nothing Then
+            RemoveHandler combo.SelectedIndexChanged, AddressOf EditingControl_Changed
+            AddHandler combo.SelectedIndexChanged, AddressOf EditingControl_Changed
+        End If
+        bEditingShown = True
+    End Sub
+    Private Sub EditingControl_Changed(ByVal sender As Object, ByVal e As EventArgs)
+        If bEditingShown AndAlso IsCurrentCellInEditMode Then NotifyCurrentCellDirty(True)
+    End Sub
     Public Shadows ReadOnly Property IsCurrentCellDirty() As Boolean
         Get
             Return bCellDirty OrElse MyBase.IsCurrentCellDirty

@@ -113,7 +113,6 @@ Friend Module Grid
         g.BeginEdit(True)
         If g.EditingControl Is Nothing Then Return ' a read-only cell takes no typing
         g.EditingControl.Text = text
-        g.NotifyCurrentCellDirty(True)
         g.EndEdit()
     End Sub
 
@@ -140,4 +139,22 @@ Friend Module Grid
     Public Function Cell(ByVal row As Integer, ByVal col As Integer) As String
         Return CStr(Ui.Page().DataEntryGrid.Rows(row).Cells(col).Value)
     End Function
+End Module
+
+''' <summary>The user's own mouse and keys on the test display (xdotool), while the UI thread goes on.</summary>
+Friend Module Mouse
+    Public Sub Xdo(ByVal args As String)
+        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+        Thread.Sleep(400)
+    End Sub
+
+    ''' <summary>Moves onto the middle of a control's rectangle (client coordinates) and clicks that button.</summary>
+    Public Sub Click(ByVal c As Control, ByVal r As System.Drawing.Rectangle, Optional ByVal button As Integer = 1)
+        Dim p As System.Drawing.Point
+        Ui.Run(Sub() p = c.PointToScreen(New System.Drawing.Point(r.X + r.Width \ 2, r.Y + r.Height \ 2)))
+        Xdo(String.Format("mousemove {0} {1}", p.X, p.Y - 2))
+        Xdo(String.Format("mousemove {0} {1} click {2}", p.X, p.Y, button))
+    End Sub
 End Module
