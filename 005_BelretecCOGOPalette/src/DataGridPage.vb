@@ -958,7 +958,7 @@ Friend Class DataGridPage
             DataEntryGrid.NotifyCurrentCellDirty(True)
             DataEntryGrid.RefreshEdit()
             SendKeys.Send("{TAB}")
-        ElseIf addedRow IsNot Nothing Then
+        ElseIf addedRow IsNot Nothing AndAlso Not addedRow.IsNewRow Then
             DataEntryGrid.Rows.Remove(addedRow)
         End If
         paletteSetStopInterimHide()
