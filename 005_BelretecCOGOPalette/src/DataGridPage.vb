@@ -687,9 +687,10 @@ Friend Class DataGridPage
                 Util.FormatCell(row.Cells(8), False, False)
                 Util.FormatCell(row.Cells(10), False, False)
             Else
-                ' Holding the angle, radius = arc length / Δ. For example, 50 / 0.5 rad gives 100.
+                ' Holding the angle, radius = arc length / Δ, on the side the typed radius gives (a
+                ' left arc's radius stays negative). For example, 50 / 0.5 rad gives 100.
                 ' A zero Δ yields Infinity or NaN as a Double, not an exception.
-                theRadius = theArcLen / theSubAngle
+                theRadius = If(theRadius < 0, -theArcLen, theArcLen) / theSubAngle
                 row.Cells(8).Value = Util.DistanceToString(theRadius)
                 Util.FormatCell(row.Cells(8), True, False)
                 Util.FormatCell(row.Cells(9), False, False)

@@ -15,6 +15,20 @@ Public Class GridInputTests
     End Sub
 
     <Fact>
+    Public Sub ALeftArcHeldByItsAngleKeepsItsNegativeRadius()
+        Dim c() As String = Nothing
+        Ui.Run(Sub()
+                   Ui.Page().NewButton.PerformClick()
+                   Grid.Rows({"Point", "5=0,0"}, {"Arc", "7=L90", "8=-40", "9=90"})
+                   Ui.Answer("No") ' hold the angle
+                   Type(1, 10, "100")
+                   Leave()
+                   c = {Cell(1, 8), EntryJobTests.Pt(Cell(1, 15))}
+               End Sub)
+        Assert.Equal({"-63.662", "63.662,63.662"}, c)
+    End Sub
+
+    <Fact>
     Public Sub APointPickedIntoTheNewRowStaysAndACancelledPickAddsNoRow()
         Dim c() As String = Nothing
         Ui.Run(Sub()
