@@ -64,11 +64,11 @@ namespace TELSARA.Computing
         }
 
         /// <summary>
-        /// Returns the header values, not an empty dictionary, as form parameters.
+        /// An empty dictionary by default; subclasses override this to send a body.
         /// </summary>
         public virtual IDictionary<string, string> GetFormParameters()
         {
-            return _CreateDefaultRequestHeaders();
+            return new Dictionary<string, string>();
         }
         #endregion
     }

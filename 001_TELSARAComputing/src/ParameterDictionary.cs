@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.Linq;
 using System.Web;
@@ -80,7 +81,7 @@ namespace TELSARA.Computing
         /// <summary>
         /// Holds one name-to-value mapping per enum type, shared by every instance of this class.
         /// </summary>
-        static Dictionary<Type, Dictionary<String, String>> _enumMemberValueMapping = new Dictionary<Type, Dictionary<string, string>>();
+        static ConcurrentDictionary<Type, Dictionary<String, String>> _enumMemberValueMapping = new ConcurrentDictionary<Type, Dictionary<string, string>>();
 
         private String _GetEnumMemberValue(Object value)
         {
@@ -88,7 +89,8 @@ namespace TELSARA.Computing
 
             Dictionary<String, String> mapping;
             // The lookup runs before taking the lock and again inside it, so each type is mapped
-            // only once. The first read happens without the lock.
+            // only once. The first read happens without the lock, which the concurrent dictionary
+            // allows while another thread adds.
             if (!_enumMemberValueMapping.TryGetValue(enumType, out mapping))
             {
                 lock (_enumMemberValueMapping)
@@ -96,7 +98,7 @@ namespace TELSARA.Computing
                     if (!_enumMemberValueMapping.TryGetValue(enumType, out mapping))
                     {
                         mapping = _CreateMapping(enumType);
-                        _enumMemberValueMapping.Add(enumType, mapping);
+                        _enumMemberValueMapping.TryAdd(enumType, mapping);
                     }
                 }
             }

@@ -5,6 +5,7 @@ using TELSARA.Computing;
 using TELSARA.Computing.Exceptions;
 using TELSARA.Computing.Models;
 using TELSARA.Computing.Requests;
+using TELSARA.Computing.WebExceptionHandlers;
 using Xunit;
 
 namespace TELSARA.Tests
@@ -93,10 +94,32 @@ namespace TELSARA.Tests
         [Fact]
         public void ChannelMetadataUpdateSucceedsForASeededChannel()
         {
-            var response = _client.Execute(new ChannelMetadataUpdateRequest("render-channel", new ChannelMetaData { Version = "2" }));
+            var request = new ChannelMetadataUpdateRequest("render-channel", new ChannelMetaData { Version = "2" }) { XAdsTracker = "t-1", XAdsBypass = true };
+            var response = _client.Execute(request);
 
             Assert.Equal("success", response.Outcome);
             Assert.Contains("\"version\":\"2\"", response.Diagnostic);
+            Assert.Empty(request.GetFormParameters());
+        }
+
+        /// <summary>A request the server answers with 406, mapped by a job handler.</summary>
+        private class NotAcceptedRequest : ChannelMetadataUpdateRequest
+        {
+            private readonly IWebExceptionHandler _handler;
+            public NotAcceptedRequest(IWebExceptionHandler handler) : base("render-channel", null) { _handler = handler; }
+            public override void Validate() { }
+            public override IWebExceptionHandler GetWebExceptionHandler() { return _handler; }
+        }
+
+        [Fact]
+        public void JobHandlersTurnA406IntoExcessiveLoad()
+        {
+            foreach (var handler in new IWebExceptionHandler[] { new JobRequestWebExceptionHandler(), new JobSubmitWebExceptionHandler() })
+            {
+                var error = Assert.Throws<HydrogenApiException>(() => _client.Execute(new NotAcceptedRequest(handler)));
+                Assert.Equal(ErrorMessages.ExcessiveLoad, error.Message);
+            }
+            Assert.Throws<InvalidUrlException>(() => _client.Execute(new NotAcceptedRequest(new WebExceptionHandler())));
         }
 
         [Fact]

@@ -18,8 +18,15 @@ namespace TELSARA.Computing.WebExceptionHandlers
         /// <exception cref="TELSARA.Computing.Exceptions.JobAlreadyClosedOrTerminatedException"></exception>
         public override void HandleWebException(WebException webException)
         {
-            // Sets _httpStatusCode before the checks below read it.
-            base.HandleWebException(webException);
+            // Sets _httpStatusCode before the checks below read it. The base maps 406 to an invalid
+            // URL; here it means overload, mapped below.
+            try
+            {
+                base.HandleWebException(webException);
+            }
+            catch (InvalidUrlException) when (_httpStatusCode == HttpStatusCode.NotAcceptable)
+            {
+            }
 
             if (_httpStatusCode == HttpStatusCode.NotFound)
             {
