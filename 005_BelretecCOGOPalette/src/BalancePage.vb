@@ -188,6 +188,7 @@ Partial Class BalancePage
                             swap(startAng, endAng)
                         End If
                         curveArc = New Arc(ptChord, radius, endAng, startAng)
+                        Draw.DrawArc(curveArc, False)
                         linelength = curveArc.Length
                 End Select
                 pointText = pointToString_raw(qpoint)
@@ -561,16 +562,19 @@ Partial Class BalancePage
                 r2.X = r2.X + 1
                 r2.Y = r2.Y + 1
                 e.Graphics.SetClip(r2)
-                e.Graphics.FillRectangle(New SolidBrush(Me.TraverseGrid.ColumnHeadersDefaultCellStyle.BackColor), r1)
-                e.Graphics.DrawRectangle(Pens.Gray, r1)
-                Dim sf As New StringFormat()
-                sf.Alignment = StringAlignment.Center
-                sf.LineAlignment = StringAlignment.Far
-                Dim s As String = If(11 = iColumn, My.Resources.AECCCGP_STR_HEADER_SIDE, My.Resources.AECCCGP_STR_HEADER_ADJUSTMENT)
+                Using back As New SolidBrush(Me.TraverseGrid.ColumnHeadersDefaultCellStyle.BackColor), _
+                      fore As New SolidBrush(Me.TraverseGrid.ColumnHeadersDefaultCellStyle.ForeColor), _
+                      sf As New StringFormat()
+                    e.Graphics.FillRectangle(back, r1)
+                    e.Graphics.DrawRectangle(Pens.Gray, r1)
+                    sf.Alignment = StringAlignment.Center
+                    sf.LineAlignment = StringAlignment.Far
+                    Dim s As String = If(11 = iColumn, My.Resources.AECCCGP_STR_HEADER_SIDE, My.Resources.AECCCGP_STR_HEADER_ADJUSTMENT)
 
-                e.Graphics.DrawString(s, _
-                                  Me.TraverseGrid.ColumnHeadersDefaultCellStyle.Font, _
-                                  New SolidBrush(Me.TraverseGrid.ColumnHeadersDefaultCellStyle.ForeColor), r1, sf)
+                    e.Graphics.DrawString(s, _
+                                      Me.TraverseGrid.ColumnHeadersDefaultCellStyle.Font, _
+                                      fore, r1, sf)
+                End Using
                 e.Graphics.ResetClip()
             End If
         Next
@@ -589,15 +593,21 @@ Partial Class BalancePage
                 For Each row As DataGridViewRow In TraverseGrid.Rows
                     Try
                         ' Row 1's direction seeds the chain. Each later direction is the previous
-                        ' one minus its turned angle less π plus the share.
+                        ' one minus its turned angle less π plus the share. It is also the side's
+                        ' direction for the unbalanced pass, so Balance adjusts the adjusted sides.
                         If row.Index = 1 Then
                             Dim direction As String = row.Cells(cTrvIndex.eDirection).Value
                             GetAngleFromString(direction, angle, angType)
                         ElseIf row.Index > 1 Then
-                            Dim dTurnedAngle As Double = Convert.ToDouble(row.Cells(cTrvIndex.eTurnedAngle).Value) - Math.PI
+                            ' The turned angle is the degree text DrawTurnedAngles wrote; a row
+                            ' without one is skipped.
+                            Dim dTurnedAngle As Double
+                            If Not GetAngleFromString(row.Cells(cTrvIndex.eTurnedAngle).Value, dTurnedAngle) Then Continue For
+                            dTurnedAngle = dTurnedAngle - Math.PI
                             dTurnedAngle = dTurnedAngle + dBalanceAngle
                             Dim dBalanced As Double = angle - dTurnedAngle
                             row.Cells(cTrvIndex.eDirection).Value = AngleToBearing(dBalanced, 4)
+                            row.Cells(cTrvIndex.eOrgDirection).Value = row.Cells(cTrvIndex.eDirection).Value
                             angle = dBalanced
                             If angle > 2 * Math.PI Then
                                 angle -= 2 * Math.PI

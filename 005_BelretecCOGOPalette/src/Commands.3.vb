@@ -28,8 +28,10 @@ Partial Public Class Commands
         g_traverse = New Traverse()
         g_traverse.POB = New Point3d(pt2dCurrentView.X, pt2dCurrentView.Y, 0)
 
-        _do = New MyDrawOverrule
-        Overrule.AddOverrule(RXObject.GetClass(GetType(MText)), _do, True)
+        If _do Is Nothing Then
+            _do = New MyDrawOverrule
+            Overrule.AddOverrule(RXObject.GetClass(GetType(MText)), _do, True)
+        End If
         ' Overruling is a global switch. Without it, the added MText overrule has no effect.
         Overrule.Overruling = True
 

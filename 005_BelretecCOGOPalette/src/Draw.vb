@@ -512,14 +512,15 @@ Public Class Draw
         db = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
         Dim tr As Transaction
         tr = db.TransactionManager.StartTransaction()
+        Using tr
+            Dim bt As BlockTable
+            bt = db.BlockTableId.GetObject(OpenMode.ForRead)
 
-        Dim bt As BlockTable
-        bt = db.BlockTableId.GetObject(OpenMode.ForRead)
-
-        blkRec = bt(sBlock).GetObject(OpenMode.ForRead)
-        Dim idArrow As ObjectId = blkRec.ObjectId
-        tr.Commit()
-        Return idArrow
+            blkRec = bt(sBlock).GetObject(OpenMode.ForRead)
+            Dim idArrow As ObjectId = blkRec.ObjectId
+            tr.Commit()
+            Return idArrow
+        End Using
 
     End Function
 

@@ -149,21 +149,20 @@ Public Class ExportGraphics
     Private Shared Sub addPolylinesToDwg(ByVal polylineList As List(Of Polyline))
         Dim doc = Application.DocumentManager.MdiActiveDocument
         Using doc.LockDocument()
-            Using db As Database = doc.Database
-                ' Polylines appended here belong to the drawing database once
-                ' AddNewlyCreatedDBObject runs; none are added if the transaction does not commit.
-                Dim trans As Transaction = db.TransactionManager.StartTransaction()
-                Using trans
-                    Dim blockTable = CType(trans.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
+            Dim db As Database = doc.Database
+            ' Polylines appended here belong to the drawing database once
+            ' AddNewlyCreatedDBObject runs; none are added if the transaction does not commit.
+            Dim trans As Transaction = db.TransactionManager.StartTransaction()
+            Using trans
+                Dim blockTable = CType(trans.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
 
-                    Dim btr = CType(trans.GetObject(blockTable(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
+                Dim btr = CType(trans.GetObject(blockTable(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
 
-                    For Each poly In polylineList
-                        btr.AppendEntity(poly)
-                        trans.AddNewlyCreatedDBObject(poly, True)
-                    Next
-                    trans.Commit()
-                End Using
+                For Each poly In polylineList
+                    btr.AppendEntity(poly)
+                    trans.AddNewlyCreatedDBObject(poly, True)
+                Next
+                trans.Commit()
             End Using
         End Using
     End Sub

@@ -20,18 +20,17 @@ Public Class ImportGraphics
         End If
 
         ed.WriteMessage(vbCrLf)
-        Using db As Database = doc.Database
-            Using transMgr As TransactionManager = db.TransactionManager
-                Using trans As Transaction = transMgr.StartTransaction()
-                    Dim obj As DBObject = trans.GetObject(entityResult.ObjectId, OpenMode.ForRead)
-                    Dim poly As Polyline = getPolylineFromSelectedDbObject(obj)
+        Dim db As Database = doc.Database
+        Dim transMgr As TransactionManager = db.TransactionManager
+        Using trans As Transaction = transMgr.StartTransaction()
+            Dim obj As DBObject = trans.GetObject(entityResult.ObjectId, OpenMode.ForRead)
+            Dim poly As Polyline = getPolylineFromSelectedDbObject(obj)
 
-                    pt0 = poly.GetPoint2dAt(0)
-                    sidesData = extractTraverseDataFromPoly(poly)
+            pt0 = poly.GetPoint2dAt(0)
+            sidesData = extractTraverseDataFromPoly(poly)
+            If poly IsNot obj Then poly.Dispose()
 
-                    trans.Commit()
-                End Using
-            End Using
+            trans.Commit()
         End Using
         Return True
     End Function
@@ -44,9 +43,9 @@ Public Class ImportGraphics
             thePolyline = DirectCast(plEntity, Polyline)
         Else
             ' A Polyline2d is copied into a new in-memory Polyline that is never added to the
-            ' drawing.
+            ' drawing; the picked object keeps its id.
             thePolyline = New Polyline()
-            thePolyline.ConvertFrom(plEntity, True)
+            thePolyline.ConvertFrom(plEntity, False)
         End If
         Return thePolyline
     End Function

@@ -16,10 +16,11 @@ Public Class MyDrawOverrule
             ' A clone is drawn so the stored entity keeps its own color. For anything that is not
             ' MText, TryCast gives Nothing, the next lines throw, and the catch draws the original
             ' unchanged.
-            Dim dbText As MText = TryCast(DirectCast(drawable, Autodesk.AutoCAD.Runtime.RXObject).Clone(), MText)
-            wd.SubEntityTraits.Color = 7
-            dbText.ColorIndex = 7
-            bRetVal = MyBase.WorldDraw(dbText, wd)
+            Using dbText As MText = TryCast(DirectCast(drawable, Autodesk.AutoCAD.Runtime.RXObject).Clone(), MText)
+                wd.SubEntityTraits.Color = 7
+                dbText.ColorIndex = 7
+                bRetVal = MyBase.WorldDraw(dbText, wd)
+            End Using
         Catch ex As Exception
             bRetVal = MyBase.WorldDraw(drawable, wd)
         End Try

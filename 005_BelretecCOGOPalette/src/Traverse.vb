@@ -10,6 +10,7 @@ Public Class Traverse
     Public Property POB() As Point3d
         Set(ByVal value As Point3d)
             ptPOB = value
+            bPOBSet = True
             CalculateTraverse()
         End Set
         Get
@@ -17,6 +18,7 @@ Public Class Traverse
         End Get
     End Property
     Private ptPOB As Point3d
+    Private bPOBSet As Boolean
 
     Public Property POC() As Point3d
         Set(ByVal value As Point3d)
@@ -52,7 +54,7 @@ Public Class Traverse
 
     Private Sub CalculateTraverse()
 
-        If IsNothing(ptPOB) Then
+        If Not bPOBSet Then
             sClosure = "Traverse length: 855'"
         Else
             Select Case ptPOC

@@ -452,8 +452,8 @@ Continuing:
     End Function
     ''' <summary>
     ''' Converts text to radians. Spaced text becomes D, M, S fields: a third field longer than two
-    ''' digits gets a decimal point after its second digit, so "25 15 301255" becomes
-    ''' 25°15'30.1255". Any exception returns False and leaves dDegrees unchanged.
+    ''' digits and without a decimal point gets one after its second digit, so "25 15 301255"
+    ''' becomes 25°15'30.1255". Any exception returns False and leaves dDegrees unchanged.
     ''' </summary>
     Public Shared Function DMS(ByVal strDegrees As String, ByRef dDegrees As Double) As Boolean
 
@@ -471,7 +471,7 @@ Continuing:
                     Case 1 'just Deg and Min like "25 15"
                         strD &= str(0) & "d" & str(1) & "'"
                     Case 2 '"25 15 30" or "25 15 30.1255"
-                        If Len(str(2)) > 2 Then
+                        If Len(str(2)) > 2 AndAlso Not str(2).Contains(".") Then
                             str(2) = Microsoft.VisualBasic.Left(str(2), 2) & "." & Microsoft.VisualBasic.Right(str(2), Len(str(2)) - 2) 'if second has decimal degrees, change it to 25 15 30.1255
                         End If
                         strD &= str(0) & "d" & str(1) & "'" + str(2) & """" '25d15'30"
@@ -852,16 +852,18 @@ _False_:
             Dim ed As Editor = docMng.MdiActiveDocument.Editor
             Dim db As Database = docMng.MdiActiveDocument.Database
             Using tr As Transaction = db.TransactionManager.StartTransaction()
-                Dim lt = TryCast(tr.GetObject(db.LayerTableId, OpenMode.ForRead, False), LayerTable)
+                Dim lt = TryCast(tr.GetObject(db.LayerTableId, OpenMode.ForWrite, False), LayerTable)
 
                 Dim oids As New ObjectIdCollection()
-                Dim oid As ObjectId = lt(sLayer)
+                Dim oid As ObjectId = If(lt.Has(sLayer), lt(sLayer), ObjectId.Null)
 
                 If Not oid.IsValid Then
                     Dim ltr As New LayerTableRecord()
                     ltr.Name = sLayer
                     oid = lt.Add(ltr)
+                    tr.AddNewlyCreatedDBObject(ltr, True)
                 End If
+                tr.Commit()
 
                 Return oid
             End Using
@@ -953,9 +955,10 @@ _False_:
 
         Catch
             tr.Abort()
+            Throw
         Finally
             tr.Dispose()
-            tm.Dispose()
+            lock.Dispose()
         End Try
     End Sub
     Public Shared Sub OpenHelp()
@@ -1016,9 +1019,11 @@ _False_:
 
         Dim i As Integer
         Dim dMinute, dSec As Double
-        i = Fix(dVal)
-        dMinute = (dVal - i) * 60
-        dSec = (dMinute - Fix(dMinute)) * 60
+        ' Rounded to whole seconds first, so 59.5 seconds or more carries into the minutes.
+        Dim lSeconds As Long = CLng(Math.Round(dVal * 3600, MidpointRounding.AwayFromZero))
+        i = lSeconds \ 3600
+        dMinute = (lSeconds \ 60) Mod 60
+        dSec = lSeconds Mod 60
 
         Dim angleString As String = String.Format("{0}° {1:00}' {2:00}""", i, Fix(dMinute), dSec)
         Return angleString
@@ -1033,9 +1038,11 @@ _False_:
 
         Dim i As Integer
         Dim dMinute, dSec As Double
-        i = Fix(dVal)
-        dMinute = (dVal - i) * 60
-        dSec = (dMinute - Fix(dMinute)) * 60
+        ' Rounded to whole seconds first, so 59.5 seconds or more carries into the minutes.
+        Dim lSeconds As Long = CLng(Math.Round(dVal * 3600, MidpointRounding.AwayFromZero))
+        i = lSeconds \ 3600
+        dMinute = (lSeconds \ 60) Mod 60
+        dSec = lSeconds Mod 60
 
         Dim angleString As String = String.Format("{0}° {1:00}' {2:00}""", i, Fix(dMinute), dSec)
         Return angleString

@@ -61,4 +61,21 @@ Public Class DrawingJobTests
         Assert.True(gone)
         Assert.Equal({"S", "500.000,470.000", "E", "520.000,470.000"}, c)
     End Sub
+
+    <Fact>
+    Public Sub SetLayerAddsTheLayerAndDrawBlockEndsItsTransaction()
+        Dim layer As ObjectId, has As Boolean, open As Integer
+        Ui.Run(Sub()
+                   layer = Util.SetLayer("Traverse")
+                   Dim db As Database = Util.CurrentDoc.Database
+                   Using tr As Transaction = db.TransactionManager.StartTransaction()
+                       has = DirectCast(tr.GetObject(db.LayerTableId, OpenMode.ForRead), LayerTable).Has("Traverse")
+                   End Using
+                   Assert.ThrowsAny(Of Exception)(Function() Draw.DrawBlock(False)) ' the host has no block without a name
+                   open = db.TransactionManager.NumberOfActiveTransactions
+               End Sub)
+        Assert.True(layer.IsValid)
+        Assert.True(has)
+        Assert.Equal(0, open)
+    End Sub
 End Class

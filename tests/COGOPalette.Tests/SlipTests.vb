@@ -44,4 +44,15 @@ Public Class SlipTests
                End Sub, "100,100")
         Assert.Equal({"N 45°00'00"" E", "141.421", "100.000,100.000"}, c)
     End Sub
+
+    <Fact>
+    Public Sub ATurnedAngleWithDecimalSecondsGivesTheLeg()
+        Dim c() As String = Nothing
+        Ui.Run(Sub()
+                   Ui.Page().NewButton.PerformClick()
+                   Grid.Rows({"Point", "5=0,0"}, {"Line", "1=N", "3=100"}, {"Line", "1=90 00 00", "3=100"}, {"Line", "1=90 00 00.0", "3=100"})
+                   c = {EntryJobTests.Pt(Cell(2, 15)), EntryJobTests.Pt(Cell(3, 15))}
+               End Sub)
+        Assert.Equal({"-100.000,100.000", "-100.000,0.000"}, c)
+    End Sub
 End Class
