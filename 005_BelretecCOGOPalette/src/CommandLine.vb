@@ -212,6 +212,14 @@ Public Class CommandLine
                     datarow.sAngleString = angString
                     datarow.dDistance = dDist
                     datarow.sDistanceString = dDist.ToString
+                    ' The line's end point becomes the start of the next line, as a picked point does.
+                    ' A typed course or deflection angle turns from the previous direction, as drawn.
+                    If ptAng.Status <> PromptStatus.OK AndAlso datarow.eAngleType = AngleType.eCourseAngle Then
+                        dDir = dLastDir + Math.PI - dDir
+                    ElseIf ptAng.Status <> PromptStatus.OK AndAlso datarow.eAngleType = AngleType.eDeflectionAngle Then
+                        dDir = dLastDir + dDir
+                    End If
+                    datarow.lastPoint = ptLast + New Vector3d(dDist, 0, 0).RotateBy(dDir, Vector3d.ZAxis)
                 Else
                     ' Cancel or Enter at the distance prompt returns False without touching the
                     ' row.

@@ -17,10 +17,11 @@ Public Class ControlPage
         Dim pickedCogoPoint As CogoPoint = Nothing
         Dim labelstring As String = ""
         If Util.SelectPoint(pickedPoint, pickedCogoPoint, labelstring) Then
-            UpdatePOB( pickedPoint )
-            ' Setting the name raises POBName_TextChanged, which looks the name up again and, if
-            ' found, calls UpdatePOB a second time.
+            ' Setting the name raises POBName_TextChanged, which looks the name up and, if found,
+            ' calls UpdatePOB. The name is set first, so that a closed traverse's closing name
+            ' follows the new start name and not the previous one.
             POBName.Text = labelstring
+            UpdatePOB( pickedPoint )
         End If
     End Sub
 

@@ -234,7 +234,9 @@ Friend Class DataGridPage
                 rect1.X = rect1.X + 1
                 rect1.Y = rect1.Y + 1
                 e.Graphics.SetClip(rect1)
-                e.Graphics.FillRectangle(New SolidBrush(DataEntryGrid.ColumnHeadersDefaultCellStyle.BackColor), rec)
+                Using backBrush As New SolidBrush(DataEntryGrid.ColumnHeadersDefaultCellStyle.BackColor)
+                    e.Graphics.FillRectangle(backBrush, rec)
+                End Using
                 e.Graphics.DrawRectangle(Pens.Gray, rec)
                 Dim strFormater As New System.Drawing.StringFormat
                 strFormater.Alignment = StringAlignment.Center
@@ -244,6 +246,8 @@ Friend Class DataGridPage
                 Dim font = DataEntryGrid.ColumnHeadersDefaultCellStyle.Font
                 Dim theBrush = New SolidBrush(DataEntryGrid.ColumnHeadersDefaultCellStyle.ForeColor)
                 e.Graphics.DrawString(theColumnName, font, theBrush, rec, strFormater)
+                theBrush.Dispose()
+                strFormater.Dispose()
                 e.Graphics.ResetClip()
             End If
         Next
@@ -321,9 +325,10 @@ Friend Class DataGridPage
 
         If currentRow.Index = 0 Then Return
 
-        Dim aboveRow As DataGridViewRow = DataEntryGrid.Rows(currentRow.Index - 1)
-        ' Column 15 of the row directly above holds its resolved end point as text, and the pick
-        ' starts there. An empty cell means that row is unresolved.
+        ' The leg starts, as drawn, at the last row above that is not a side shot. Its column 15
+        ' holds its resolved end point as text, and the pick starts there. An empty cell means that
+        ' row is unresolved.
+        Dim aboveRow As DataGridViewRow = getLastNonSideShotRow(currentRow.Index)
         Dim ptObj As Object = aboveRow.Cells.Item(15).Value
         If ptObj Is Nothing Then ' no above row 3d point resolved
             MessageBox.Show(My.Resources.AECCCGP_MSG_ABOVE_ROW_NOT_COMPLETE,
@@ -599,10 +604,10 @@ Friend Class DataGridPage
 
     Private Sub TSM_CommandLine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSM_CommandLine.Click
         ' The selected row's direction and distance come from the command line, from the end point
-        ' and direction of the row above.
+        ' and direction of the last row above that is not a side shot, as drawn.
         Dim currentRow As DataGridViewRow = getSingleSeletedRow()
         If currentRow Is Nothing OrElse currentRow.Index = 0 Then Return
-        Dim aboveRow As DataGridViewRow = DataEntryGrid.Rows(currentRow.Index - 1)
+        Dim aboveRow As DataGridViewRow = getLastNonSideShotRow(currentRow.Index)
         Dim abovePt As Point3d? = Util.StringToPoint(CStr(aboveRow.Cells(15).Value))
         If abovePt Is Nothing Then
             MessageBox.Show(My.Resources.AECCCGP_MSG_ABOVE_ROW_NOT_COMPLETE,
@@ -793,30 +798,30 @@ Friend Class DataGridPage
             If extension.ToLower() = FILE_EXT_TRVX Then
                 importFromTrvx(sFilePath)
             Else
-                Dim sr As New StreamReader(sFilePath)
-                DataEntryGrid.Rows.Clear()
-                Dim rowValues() As String
-                Dim idx As Integer
-                Dim row As DataGridViewRow
+                Using sr As New StreamReader(sFilePath)
+                    DataEntryGrid.Rows.Clear()
+                    Dim rowValues() As String
+                    Dim idx As Integer
+                    Dim row As DataGridViewRow
 
-                While Not sr.EndOfStream
-                    ' Short lines are padded with Nothing to 12 fields, and extra fields are
-                    ' dropped. VB's = treats Nothing as "", so padded fields count as empty in
-                    ' validateInputLine.
-                    rowValues = Split(sr.ReadLine(), ",")
-                    Array.Resize(rowValues, trv2IoCols.Length)
-                    ' Lines that fail validation are skipped without notice.
-                    If validateInputLine(rowValues) Then
-                        If DataEntryGrid.Rows.Count > 0 Then
-                            idx = DataEntryGrid.Rows.Add()
+                    While Not sr.EndOfStream
+                        ' Short lines are padded with Nothing to 12 fields, and extra fields are
+                        ' dropped. VB's = treats Nothing as "", so padded fields count as empty in
+                        ' validateInputLine.
+                        rowValues = Split(sr.ReadLine(), ",")
+                        Array.Resize(rowValues, trv2IoCols.Length)
+                        ' Lines that fail validation are skipped without notice.
+                        If validateInputLine(rowValues) Then
+                            If DataEntryGrid.Rows.Count > 0 Then
+                                idx = DataEntryGrid.Rows.Add()
+                            End If
+                            row = DataEntryGrid.Rows.Item(idx)
+                            setRowData(row, rowValues)
+                            enableRowCells(row)
                         End If
-                        row = DataEntryGrid.Rows.Item(idx)
-                        setRowData(row, rowValues)
-                        enableRowCells(row)
-                    End If
 
-                End While
-                sr.Close()
+                    End While
+                End Using
             End If
             ' After loading, the last grid row is reset to "Line", or to "Point" when it is the
             ' only row.
@@ -868,7 +873,7 @@ Friend Class DataGridPage
             colIdx = trv2IoCols(i)
             Select Case colIdx
                 Case colIndex.eLocation, colIndex.eCenter, colIndex.eControl
-                    row.Cells(colIdx).Value = values(i).Replace(ControlChars.Tab, ","c)
+                    row.Cells(colIdx).Value = values(i)?.Replace(ControlChars.Tab, ","c)
                 Case Else
                     row.Cells(colIdx).Value = values(i)
             End Select
@@ -1199,6 +1204,8 @@ Friend Class DataGridPage
                 .Cells(12).Value = False
                 .Cells(9).Value = cellsData(6)
             End With
+            ' The row was enabled as a Line when added; its imported type decides its cells.
+            enableRowCells(DataEntryGrid.Rows(DataEntryGrid.Rows.Count - 2))
         Next
     End Sub
 
@@ -1291,6 +1298,7 @@ Friend Class DataGridPage
 
     Private Function getTraverseExtents() As Autodesk.AutoCAD.DatabaseServices.Extents3d
         Dim ext As New Autodesk.AutoCAD.DatabaseServices.Extents3d()
+        Dim bFirst As Boolean = True
         For Each row As DataGridViewRow In DataEntryGrid.Rows
             ' Stops at the new-row entry. Rows without a parsable end point in column 15 are left
             ' out.
@@ -1299,7 +1307,9 @@ Friend Class DataGridPage
             If pointObject Is Nothing Then Continue For
             Dim p As Point3d? = Util.StringToPoint(pointObject.ToString)
             If Not p Is Nothing Then
-                ext.AddPoint(p.Value)
+                ' The first point starts the extents; a new Extents3d holds the origin.
+                If bFirst Then ext = New Autodesk.AutoCAD.DatabaseServices.Extents3d(p.Value, p.Value) Else ext.AddPoint(p.Value)
+                bFirst = False
             End If
 
         Next

@@ -35,16 +35,19 @@ Friend Class TrvxFileImporter
     End Sub
 
     Private Sub assertHeader(ByVal sr As StreamReader)
-        ' An empty file makes ReadLine return Nothing, so Trim throws instead of the header check
-        ' reporting it.
-        Dim sLine As String = sr.ReadLine().Trim()
+        ' An empty file makes ReadLine return Nothing, which Trim turns into "", so the header check
+        ' reports it.
+        Dim sLine As String = Trim(sr.ReadLine())
         If (sLine <> "Traverse Data") Then
             Throw New Exception("Invalid TRVX header.")
         End If
     End Sub
 
     Private Function readPoint(ByVal sr As StreamReader) As String
-        Return sr.ReadLine().Trim()
+        Dim sLine As String = sr.ReadLine()
+        ' A file that ends before its point lines is reported as a bad file, as a bad header is.
+        If sLine Is Nothing Then Throw New Exception("Invalid TRVX file.")
+        Return sLine.Trim()
     End Function
 
     Private Sub addPointSide(ByVal rows As DataGridViewRowCollection, ByVal point As String)

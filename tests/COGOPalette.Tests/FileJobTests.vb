@@ -33,4 +33,16 @@ Public Class FileJobTests
         Assert.Equal("1150,1050 1100.000,1100.000", arcEnd)
         Assert.Equal(imported, reopened)
     End Sub
+    <Fact>
+    Public Sub Trv2LinesWithFewerFieldsOpen()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "cogo-" & Guid.NewGuid().ToString("N") & ".trv2")
+        System.IO.File.WriteAllLines(file, {"Point,,,500" & vbTab & "500", "Line,N,100"})
+        Dim c() As String = Nothing
+        Ui.Run(Sub()
+                   Ui.Answer(file)
+                   Ui.Page().OpenButton.PerformClick()
+                   c = {Cell(0, 5), Cell(1, 1), Cell(1, 3), EntryJobTests.Pt(Cell(1, 15))}
+               End Sub)
+        Assert.Equal({"500,500", "N", "100", "500.000,600.000"}, c)
+    End Sub
 End Class

@@ -91,4 +91,56 @@ Public Class GridInputTests
                End Sub)
         Assert.Equal(1, rows)
     End Sub
+    <Fact>
+    Public Sub CommandLineAngleAndDistanceAfterAnAngleTypeKeywordFillTheRow()
+        Dim c As New List(Of String)
+        Ui.Run(Sub()
+                   Ui.Page().NewButton.PerformClick()
+                   Grid.Rows({"Point", "5=0,0"}, {"Line", "1=N", "3=10"}, {"Line"})
+                   Dim g As DataGridView = Ui.Page().DataEntryGrid
+                   For Each r As Integer In {1, 2}
+                       g.ClearSelection()
+                       g.Rows(r).Selected = True
+                       Ui.Page().TSM_CommandLine.PerformClick()
+                       c.AddRange({Cell(r, 1), Cell(r, 3)})
+                   Next
+               End Sub, "AngleDistance", "45", "20", "AngleDistance", "Deflection", "R90", "50")
+        Assert.Equal({"N 45°00'00"" E", "20", "R90", "50"}, c)
+    End Sub
+
+    <Fact>
+    Public Sub PickBearingAndDistanceAfterASideShotStartsAtTheLegsEnd()
+        Dim c() As String = Nothing
+        Ui.Run(Sub()
+                   Ui.Page().NewButton.PerformClick()
+                   Grid.Rows({"Point", "5=0,0"}, {"Line", "1=N", "3=100"}, {"Side Shot", "1=E", "3=50"}, {"Line"})
+                   Dim g As DataGridView = Ui.Page().DataEntryGrid
+                   g.ClearSelection()
+                   g.Rows(3).Selected = True
+                   Ui.Page().PickBearingAndDistanceMenu.PerformClick()
+                   c = {Cell(3, 1), Cell(3, 3)}
+               End Sub, "0,200")
+        Assert.Equal({"N", "100.000"}, c)
+    End Sub
+
+    <Fact>
+    Public Sub AnArcFromAPolylineTakesATypedRadius()
+        Dim handle As String = Nothing, c() As String = Nothing
+        Ui.Run(Sub()
+                   ' A line east, then a counter-clockwise quarter arc north.
+                   Dim pl As New Autodesk.AutoCAD.DatabaseServices.Polyline()
+                   pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
+                   pl.AddVertexAt(1, New Point2d(100, 0), Math.Tan(Math.PI / 8), 0, 0)
+                   pl.AddVertexAt(2, New Point2d(100, 100), 0, 0, 0)
+                   Util.CommitEnt(pl)
+                   handle = pl.Handle.ToString()
+               End Sub)
+        Ui.Run(Sub()
+                   Ui.Page().CreateFromPolyline.PerformClick()
+                   Type(2, 8, "-50")
+                   Leave()
+                   c = {Cell(2, 8), EntryJobTests.Pt(Cell(2, 15))}
+               End Sub, handle)
+        Assert.Equal({"-50", "100.000,70.711"}, c)
+    End Sub
 End Class
