@@ -109,7 +109,7 @@ Public Class GridInputTests
     End Sub
 
     <Fact>
-    Public Sub PickBearingAndDistanceAfterASideShotStartsAtTheLegsEnd()
+    Public Sub PickAndCommandLineAfterASideShotStartAtTheLegsEnd()
         Dim c() As String = Nothing
         Ui.Run(Sub()
                    Ui.Page().NewButton.PerformClick()
@@ -118,9 +118,11 @@ Public Class GridInputTests
                    g.ClearSelection()
                    g.Rows(3).Selected = True
                    Ui.Page().PickBearingAndDistanceMenu.PerformClick()
-                   c = {Cell(3, 1), Cell(3, 3)}
-               End Sub, "0,200")
-        Assert.Equal({"N", "100.000"}, c)
+                   c = {Cell(3, 1), Cell(3, 3), Nothing, Nothing}
+                   Ui.Page().TSM_CommandLine.PerformClick() ' the command line starts there too
+                   c(2) = Cell(3, 1) : c(3) = Cell(3, 3)
+               End Sub, "0,200", "100,100")
+        Assert.Equal({"N", "100.000", "E", "100"}, c)
     End Sub
 
     <Fact>
