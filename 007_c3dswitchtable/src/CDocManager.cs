@@ -217,13 +217,11 @@ namespace c3d_switchtable
         /// <param name="db"></param>
         public void UndoADb(ref Autodesk.AutoCAD.DatabaseServices.Database db)
         {
+            // The flag tells whether Do has attached to the databases; detaching one of them leaves
+            // it set for the others.
             if (!m_bDone)
             {
                 return;
-            }
-            else
-            {
-                m_bDone = false;
             }
             try
             {

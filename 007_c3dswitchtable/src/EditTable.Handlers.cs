@@ -307,6 +307,11 @@ namespace c3d_switchtable
                 doc.Load(Functions.tt_catalog);
                 itemloaded = true;
             }
+            catch when (System.IO.File.Exists(Functions.tt_catalog)) //catalogue not readable: kept as it is
+            {
+                MessageBox.Show(Ylib.getMsg(22, 52116) + Functions.tt_catalog);
+                return;
+            }
             catch //no catalogue
             {
                 XmlDeclaration xmldecl;
@@ -325,7 +330,7 @@ namespace c3d_switchtable
                 //find node named comboBoxList.Text
                 try
                 {
-                    XmlNode table = doc.DocumentElement.SelectSingleNode(comboBoxList.Text);
+                    XmlNode table = doc.DocumentElement.SelectSingleNode(XmlConvert.VerifyName(comboBoxList.Text));
 
                     // A table with the same name is replaced: the user is told, the old node is
                     // removed and the new one is built below.
@@ -351,7 +356,7 @@ namespace c3d_switchtable
                 {
                     // Evaluated so that an invalid name still lands in the catch and blocks the
                     // save when the catalogue was just created.
-                    XmlNode table = doc.DocumentElement.SelectSingleNode(comboBoxList.Text);
+                    XmlNode table = doc.DocumentElement.SelectSingleNode(XmlConvert.VerifyName(comboBoxList.Text));
                 }
                 catch //no item
                 {
@@ -365,6 +370,7 @@ namespace c3d_switchtable
             {
                 string tableName = comboBoxList.Text;
                 XmlElement table = doc.CreateElement(tableName);
+                doc.DocumentElement.AppendChild(table);
                 //add attributes
                 LinkedListNode<Pair> node = attrList.First;
                 int i = 0;
@@ -376,9 +382,6 @@ namespace c3d_switchtable
                     element.SetAttribute("name", node.Value.name);
                     element.SetAttribute("proxyName", node.Value.newName);
                     table.AppendChild(element);
-                    // Appending a node that is already in the document moves it, so repeated calls
-                    // leave a single table element.
-                    doc.DocumentElement.AppendChild(table);
 
                     node = node.Next;
                     i++;
@@ -393,8 +396,8 @@ namespace c3d_switchtable
 
         /// <summary>
         /// Writes the current list back into the chosen table, replacing it. Nothing is written
-        /// when the catalogue fails to load or no name is chosen, and m_cSelXMLNode then keeps its
-        /// previous value.
+        /// when the catalogue fails to load, no name is chosen or the name is not valid, and
+        /// m_cSelXMLNode then keeps its previous value.
         /// </summary>
         private void btnOK_Click(object sender, EventArgs e)
         {
@@ -412,7 +415,17 @@ namespace c3d_switchtable
             //update node named comboBoxList.Text
             if (loaded && comboBoxList.Text.Length > 0)
             {
-                XmlNode table = doc.DocumentElement.SelectSingleNode(comboBoxList.Text);
+                XmlNode table;
+                try
+                {
+                    table = doc.DocumentElement.SelectSingleNode(XmlConvert.VerifyName(comboBoxList.Text));
+                }
+                catch //no item
+                {
+                    // An invalid table name blocks the write, as it blocks the save.
+                    MessageBox.Show(Ylib.getMsg(22, 52157));
+                    return;
+                }
 
                 if (table != null)
                 {
@@ -421,6 +434,7 @@ namespace c3d_switchtable
 
                 string tableName = comboBoxList.Text;
                 XmlElement newTable = doc.CreateElement(tableName);
+                doc.DocumentElement.AppendChild(newTable);
                 //add attributes
                 LinkedListNode<Pair> node = attrList.First;
                 int i = 0;
@@ -430,7 +444,6 @@ namespace c3d_switchtable
                     element.SetAttribute("name", node.Value.name);
                     element.SetAttribute("proxyName", node.Value.newName);
                     newTable.AppendChild(element);
-                    doc.DocumentElement.AppendChild(newTable);
 
                     node = node.Next;
                     i++;

@@ -61,7 +61,7 @@ namespace c3d_switchtable
             axisNames.Clear();
 
             ObjectIdCollection alignments = civilDoc.GetAlignmentIds();
-            var trans = dwgDb.TransactionManager.StartOpenCloseTransaction();
+            using (var trans = dwgDb.TransactionManager.StartOpenCloseTransaction())
             if (trans != null)
             {
                 foreach (ObjectId id in alignments)
@@ -142,8 +142,7 @@ namespace c3d_switchtable
             {
                 ObjectIdCollection alignments = civilDoc.GetAlignmentIds();
 
-                var trans = dwgDb.TransactionManager.StartOpenCloseTransaction();
-
+                using (var trans = dwgDb.TransactionManager.StartOpenCloseTransaction())
                 if (trans != null)
                 {
                     foreach (ObjectId id in alignments)
@@ -266,8 +265,8 @@ namespace c3d_switchtable
         /// Builds a turnout table and appends it to model space. ii chooses the source of turnouts:
         /// 1 means every tagged turnout in the drawing, 2 means only those whose C3D_TO_MAIN_AXIS
         /// equals myax, and 3 means the ids passed in toids. When inspt is null, the user is asked
-        /// for the insertion point. The settings are stored on the new table as SWTABLE_* xdata so
-        /// that UpdateTable can rebuild it.
+        /// for the insertion point, and a cancelled prompt draws nothing. The settings are stored on
+        /// the new table as SWTABLE_* xdata so that UpdateTable can rebuild it.
         /// </summary>
         internal static void DrawTable(string preset, double rowHeight, double textHeight, string color, int ii, string myax, ref ObjectIdCollection toids, object inspt = null)
         {
@@ -643,6 +642,11 @@ namespace c3d_switchtable
                             {
                                 ppo = new PromptPointOptions(Ylib.getMsg(22, 52153));
                                 ppr = acDocEd.GetPoint(ppo);
+                                if (ppr.Status != PromptStatus.OK)
+                                {
+                                    tr.Dispose();
+                                    return;
+                                }
                                 acTable.Position = (Point3d)ppr.Value;
                             }
                             else
@@ -687,9 +691,9 @@ namespace c3d_switchtable
 
         /// <summary>
         /// Redraws every table that carries the SWTABLE_PRESET and SWTABLE_TYPE xdata. Each one is
-        /// erased and drawn again at its old position with its saved settings. Any exception is
-        /// swallowed and the transaction is disposed without committing, so erasures made so far
-        /// are not kept.
+        /// drawn again at its old position with its saved settings, and then erased. Any exception
+        /// is swallowed; the tables drawn again so far are kept, and the one that failed and those
+        /// after it are left as they were.
         /// </summary>
         public static void UpdateTable()
         {
@@ -731,21 +735,22 @@ namespace c3d_switchtable
                                 {
                                     Table tid = (Table)tr.GetObject(id2, OpenMode.ForWrite);
 
-                                    // The position must be read before Erase, because the new
-                                    // table is placed exactly where the old one was.
+                                    // The new table is placed exactly where the old one was;
+                                    // the old one is erased once the new one is drawn, so a
+                                    // failed redraw leaves it in place.
                                     object inspt = tid.Position;
-                                    tid.Erase();
 
                                     DrawTable((string)preset, (double)rheight, (double)theight, (string)scolor, (int)stype, (string)smyax, ref oids, inspt);
+                                    tid.Erase();
                                 }
                                 else if ((int)stype == 2)
                                 {
                                     Table tid = (Table)tr.GetObject(id2, OpenMode.ForWrite);
 
                                     object inspt = tid.Position;
-                                    tid.Erase();
 
                                     DrawTable((string)preset, (double)rheight, (double)theight, (string)scolor, (int)stype, (string)smyax, ref oids, inspt);
+                                    tid.Erase();
                                 }
                                 else if ((int)stype == 3)
                                 {
@@ -776,9 +781,9 @@ namespace c3d_switchtable
                                             Table tid = (Table)tr.GetObject(id2, OpenMode.ForWrite);
 
                                             object inspt = tid.Position;
-                                            tid.Erase();
 
                                             DrawTable((string)preset, (double)rheight, (double)theight, (string)scolor, (int)stype, (string)smyax, ref oids, inspt);
+                                            tid.Erase();
                                         }
                                     }
                                 }
@@ -790,7 +795,8 @@ namespace c3d_switchtable
             }
             catch
             {
-                if ((tr != null)) tr.Dispose();
+                // The tables drawn again so far keep their erasures.
+                if ((tr != null)) tr.Commit();
             }
         }
 

@@ -155,7 +155,8 @@ namespace c3d_switchtable
                  tr = db.TransactionManager.StartOpenCloseTransaction();
             }catch {}
 
-            if (tr != null)            {
+            try {
+            if (tr != null) using (tr)            {
                  DBDictionary nameD = (DBDictionary)tr.GetObject(db.NamedObjectsDictionaryId, OpenMode.ForWrite, false);
                 try   {
                     // GetAt throws when the name is missing, and that exception is what leads to
@@ -190,9 +191,11 @@ namespace c3d_switchtable
                 }
                 tr.Commit();
             }
+            } finally {
             // The lock is released even when no transaction could be started, and in that case the
-            // method returns false.
+            // method returns false, or when setting the record fails.
             dl.Dispose();
+            }
              return res;
          }
 

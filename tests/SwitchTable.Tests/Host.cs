@@ -17,6 +17,9 @@ namespace SwitchTable.Tests
     public abstract class Host : IDisposable
     {
         protected readonly Document Doc;
+        /// <summary>How many message boxes were shown; each is answered with its OK button.</summary>
+        protected int Messages;
+        private readonly EventHandler answer;
         private readonly string dir = Path.Combine(Path.GetTempPath(), "swtable-" + Guid.NewGuid().ToString("N"));
         private static readonly string catalogue = Functions.tt_catalog;
 
@@ -32,10 +35,19 @@ namespace SwitchTable.Tests
             File.Copy(catalogue, Functions.tt_catalog = Path.Combine(dir, "c3d_switchtabledefs.xml"));
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "turnouts.json"), Path.Combine(dir, "turnouts.json"));
             Doc = HostSession.Open(Path.Combine(dir, "turnouts.json"));
+            answer = (s, e) =>
+            {
+                Form box = Application.OpenForms.OfType<Form>().FirstOrDefault(x => x.Visible && x.Modal && !(x is CreateTable) && !(x is EditTable));
+                if (box == null) return;
+                Messages++;
+                box.Controls.OfType<Button>().First().PerformClick();
+            };
+            Application.Idle += answer;
         }
 
         public void Dispose()
         {
+            Application.Idle -= answer;
             HostSession.Quit();
             Directory.Delete(dir, true);
         }

@@ -55,6 +55,14 @@ namespace SwitchTable.Tests
             Assert.Equal(3, XData(t, "SWTABLE_TYPE"));
         }
 
+        [Fact]
+        public void CancelledInsertionPoint_DrawsNoTable()
+        {
+            RunDialog(f => { }, "ESC");
+
+            Assert.Empty(Tables());
+        }
+
         [Theory]
         [InlineData("Color 45", 45)]
         [InlineData("Blue", 5)]
@@ -115,16 +123,36 @@ namespace SwitchTable.Tests
         }
 
         [Fact]
-        public void ClosedDocument_IsNoLongerWatched()
+        public void PresetGoneFromCatalogue_OtherTablesRedrawnOnce()
+        {
+            var doc = new XmlDocument();
+            doc.Load(Functions.tt_catalog);
+            string standard = doc.OuterXml;
+            doc.DocumentElement.InnerXml += "<Yard><Attr0 name=\"Name\" proxyName=\"Name\" /></Yard>";
+            doc.Save(Functions.tt_catalog);
+            RunDialog(f => { }, "10,200");
+            RunDialog(f => Find<ComboBox>(f, "comboBoxPreset").SelectedItem = "Yard", "0,0");
+            System.IO.File.WriteAllText(Functions.tt_catalog, standard);
+            HostSession.Run("ERASE", "31", "");
+
+            Table[] t = Tables();
+            Assert.Equal(2, t.Length);
+            Assert.Equal(new[] { "W4", "W2", "W3" }, Column(t.Single(x => (string)XData(x, "SWTABLE_PRESET") == "Standard"), "Name"));
+        }
+
+        [Fact]
+        public void ClosedDocuments_AreNoLongerWatched()
         {
             Database db = Doc.Database;
+            Database second = HostSession.Open(db.Filename).Database;
             HostSession.Quit();
 
-            using (Transaction tr = db.TransactionManager.StartTransaction())
-            {
-                db.GetObjectId(false, new Handle(0x31), 0).GetObject(OpenMode.ForWrite).Erase();
-                tr.Commit(); // a handler still attached would look for the closed drawing and throw
-            }
+            foreach (Database d in new[] { db, second })
+                using (Transaction tr = d.TransactionManager.StartTransaction())
+                {
+                    d.GetObjectId(false, new Handle(0x31), 0).GetObject(OpenMode.ForWrite).Erase();
+                    tr.Commit(); // a handler still attached would look for the closed drawing and throw
+                }
         }
     }
 
@@ -155,6 +183,64 @@ namespace SwitchTable.Tests
                 Find<Button>(f, "btnDel").PerformClick();
                 doc.Load(Functions.tt_catalog);
                 Assert.Equal(new[] { "Standard" }, doc.DocumentElement.ChildNodes.Cast<XmlNode>().Select(n => n.Name));
+            }
+        }
+
+        [Fact]
+        public void EmptiedPreset_KeptBySaveAndByOk()
+        {
+            var doc = new XmlDocument();
+            doc.Load(Functions.tt_catalog);
+            doc.DocumentElement.InnerXml += "<Yard><Attr0 name=\"Name\" proxyName=\"Name\" /></Yard>";
+            doc.Save(Functions.tt_catalog);
+            using (var f = new EditTable())
+            {
+                f.Show();
+                Find<ListBox>(f, "listBoxSel").SelectedIndex = 0;
+                for (int i = 0; i < 7; i++) Find<Button>(f, "btnMoveLeft").PerformClick();
+                Find<Button>(f, "btnSave").PerformClick();
+                Find<ComboBox>(f, "comboBoxList").SelectedItem = "Yard";
+                Find<ListBox>(f, "listBoxSel").SelectedIndex = 0;
+                Find<Button>(f, "btnMoveLeft").PerformClick();
+                Find<Button>(f, "btnOK").PerformClick();
+            }
+
+            doc.Load(Functions.tt_catalog);
+            Assert.Equal(new[] { "Standard:0", "Yard:0" }, doc.DocumentElement.ChildNodes.Cast<XmlNode>().Select(n => n.Name + ":" + n.ChildNodes.Count));
+            Assert.Equal(1, Messages); // the replaced table
+        }
+
+        [Theory]
+        [InlineData("btnSave", "Main/Branch")]
+        [InlineData("btnOK", "Yard 2")]
+        [InlineData("btnOK", "Main/Branch")]
+        public void InvalidPresetName_IsRefused(string button, string name)
+        {
+            string before = System.IO.File.ReadAllText(Functions.tt_catalog);
+            using (var f = new EditTable())
+            {
+                f.Show();
+                Find<ComboBox>(f, "comboBoxList").Text = name;
+                Find<Button>(f, button).PerformClick();
+            }
+
+            Assert.Equal(before, System.IO.File.ReadAllText(Functions.tt_catalog));
+            Assert.Equal(1, Messages);
+        }
+
+        [Fact]
+        public void MalformedCatalogue_IsNotOverwrittenBySave()
+        {
+            using (var f = new EditTable())
+            {
+                f.Show();
+                string slip = System.IO.File.ReadAllText(Functions.tt_catalog).Replace("?>", ">"); // a slip in the first line
+                System.IO.File.WriteAllText(Functions.tt_catalog, slip);
+                Find<ComboBox>(f, "comboBoxList").Text = "Short";
+                Find<Button>(f, "btnSave").PerformClick();
+
+                Assert.Equal(slip, System.IO.File.ReadAllText(Functions.tt_catalog));
+                Assert.Equal(1, Messages);
             }
         }
 
