@@ -1,4 +1,5 @@
 using System.Globalization;
+using System.IO;
 using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
@@ -132,7 +133,7 @@ namespace SwitchTable.Tests
             doc.Save(Functions.tt_catalog);
             RunDialog(f => { }, "10,200");
             RunDialog(f => Find<ComboBox>(f, "comboBoxPreset").SelectedItem = "Yard", "0,0");
-            System.IO.File.WriteAllText(Functions.tt_catalog, standard);
+            File.WriteAllText(Functions.tt_catalog, standard);
             HostSession.Run("ERASE", "31", "");
 
             Table[] t = Tables();
@@ -216,7 +217,7 @@ namespace SwitchTable.Tests
         [InlineData("btnOK", "Main/Branch")]
         public void InvalidPresetName_IsRefused(string button, string name)
         {
-            string before = System.IO.File.ReadAllText(Functions.tt_catalog);
+            string before = File.ReadAllText(Functions.tt_catalog);
             using (var f = new EditTable())
             {
                 f.Show();
@@ -224,7 +225,7 @@ namespace SwitchTable.Tests
                 Find<Button>(f, button).PerformClick();
             }
 
-            Assert.Equal(before, System.IO.File.ReadAllText(Functions.tt_catalog));
+            Assert.Equal(before, File.ReadAllText(Functions.tt_catalog));
             Assert.Equal(1, Messages);
         }
 
@@ -234,12 +235,12 @@ namespace SwitchTable.Tests
             using (var f = new EditTable())
             {
                 f.Show();
-                string slip = System.IO.File.ReadAllText(Functions.tt_catalog).Replace("?>", ">"); // a slip in the first line
-                System.IO.File.WriteAllText(Functions.tt_catalog, slip);
+                string slip = File.ReadAllText(Functions.tt_catalog).Replace("?>", ">"); // a slip in the first line
+                File.WriteAllText(Functions.tt_catalog, slip);
                 Find<ComboBox>(f, "comboBoxList").Text = "Short";
                 Find<Button>(f, "btnSave").PerformClick();
 
-                Assert.Equal(slip, System.IO.File.ReadAllText(Functions.tt_catalog));
+                Assert.Equal(slip, File.ReadAllText(Functions.tt_catalog));
                 Assert.Equal(1, Messages);
             }
         }
