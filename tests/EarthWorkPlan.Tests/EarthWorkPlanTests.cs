@@ -135,6 +135,20 @@ namespace EarthWorkPlan.Tests
         }
 
         [Fact]
+        public void FindBasePointGivesThePointJustOffTheSurfaceOnTheSectionLine()
+        {
+            Open(true);
+            using (EarthWorkConstructionPlanUI form = new EarthWorkConstructionPlanUI())
+            {
+                // The middle point (20, 20) of EG; the line through it drops until it clears the surface.
+                System.Threading.Tasks.Task<double[]> find = System.Threading.Tasks.Task.Run(() => form.FindBasePoint("EG"));
+                Assert.True(find.Wait(10000), "FindBasePoint did not return");
+                Assert.Equal(20.0, find.Result[0], 9);
+                Assert.InRange(find.Result[1], -1.5, -1e-9);
+            }
+        }
+
+        [Fact]
         public void SettingsRoundTripThroughTheirFile()
         {
             Open(true);

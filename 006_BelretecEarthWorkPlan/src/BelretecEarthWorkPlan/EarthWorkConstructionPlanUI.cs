@@ -128,13 +128,20 @@ namespace BelretecEarthWorkPlan
             // The second polyline is turned a further pi/2, perpendicular to the first.
             plArc.Rotate(numArray, rotation_angle_value + 1.570796326794895);
             double moveDistance = 0.1;
-            // The loop has no exit, so this method never returns a value.
+            // The line moves off the surface along the section line; the start of the first line that
+            // no longer crosses the surface is the base point.
             while (true)
             {
                 object intersectPoints = g_oAllSurf.IntersectWith(acadLwPolyline, AcExtendOption.acExtendBoth);
-                // Each pass moves the line 0.1 further along the normal to the rotated direction,
-                // so after n passes the offset is 0.1*n; for an angle of 0 the start drops by that
-                // amount in y.
+                if (((double[])intersectPoints).Length == 0)
+                {
+                    acadLwPolyline.Delete();
+                    plArc.Delete();
+                    return numArray;
+                }
+                // Each pass moves the line along the normal to the rotated direction, 0.1 further
+                // than the pass before, so after n passes the offset is 0.05*n*(n+1); for an angle
+                // of 0 the start drops by that amount in y.
                 dCoordinates[0] = ((double[])acadLwPolyline.Coordinates)[0] + moveDistance * Math.Sin(rotation_angle_value);
                 dCoordinates[1] = ((double[])acadLwPolyline.Coordinates)[1] - moveDistance * Math.Cos(rotation_angle_value);
                 dCoordinates[2] = dCoordinates[0] + 100.0;
