@@ -33,15 +33,16 @@ namespace BelretecEarthWorkPlan
 
         private void Dispose(bool disposing)
         {
-            // Set only after a commit succeeds or when there is no transaction, so a failed commit
-            // leaves this false.
+            // Set after a commit succeeds, when there is no transaction or on the finalizer path, so
+            // a failed commit leaves this false.
             if (this.disposed) { return; }
 
             try
             {
-                if (this.transaction != null)
+                if (disposing && this.transaction != null)
                 {
-                    // Commits on both paths, including when called from the finalizer.
+                    // Commits only on Dispose; the finalizer runs on its own thread and leaves the
+                    // transaction alone.
                     this.transaction.Commit();
                 }
             }
