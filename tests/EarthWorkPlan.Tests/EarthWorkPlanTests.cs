@@ -120,6 +120,28 @@ namespace EarthWorkPlan.Tests
         }
 
         [Fact]
+        public void GridLinesNotAtARightAngleAreRefusedAndTheOldPlanStays()
+        {
+            Open(true);
+            Run(new string[0], f => Click(f, "CreateButton"));
+            StringWriter output = new StringWriter();
+            TextWriter standardOutput = HostSession.Out;
+            HostSession.Out = output;
+            try
+            {
+                Run(new string[0], f => { Find(f, "GridLinesAngleTextBox").Text = "60"; Click(f, "CreateButton"); });
+            }
+            finally
+            {
+                HostSession.Out = standardOutput;
+            }
+
+            Assert.DoesNotContain("has been created", output.ToString());
+            Assert.Equal("125.00", Total("Total fill: "));
+            Assert.Equal(12, Plan(e => e is Line).Count);
+        }
+
+        [Fact]
         public void RotatedGridLiesOnTheTurnedGridAndTheSurfacesTurnBack()
         {
             Open(false);

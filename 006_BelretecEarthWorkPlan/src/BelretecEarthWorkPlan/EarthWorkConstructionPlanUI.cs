@@ -41,8 +41,10 @@ namespace BelretecEarthWorkPlan
             string finishedSurfaceComboBox = FinishedSurfaceComboBox.Text;
             string earthWorkEntityName = existingSurfaceComboBox + "@" + finishedSurfaceComboBox;
             // Entities already drawn for this existing@finished surface pair are removed first, so
-            // running again replaces the plan rather than adding a second one.
-            DeleteThisEarthWorkEntities(ref Utilities.EarthWorkSetting, earthWorkEntityName);
+            // running again replaces the plan rather than adding a second one; a grid that cannot be
+            // drawn keeps the old plan.
+            if (angle_between_grid_lines_value == 1.570796326794895)
+                DeleteThisEarthWorkEntities(ref Utilities.EarthWorkSetting, earthWorkEntityName);
             Utilities.EarthWorkSetting.XSpace = Convert.ToDouble(horizontal_interval.TrimEnd('\''));
             Utilities.EarthWorkSetting.YSpace = Convert.ToDouble(vertical_interval.TrimEnd('\''));
             Utilities.EarthWorkSetting.DrawHorVerStatTable = statistical_table;
@@ -57,8 +59,7 @@ namespace BelretecEarthWorkPlan
             ProgressBar empty = new ProgressBar();
             ProgressBar creatingPlanProgressBar = CreatingPlanProgressBar;
             // Only a right angle between grid lines (pi/2, compared exactly) is drawn; any other
-            // angle falls to the final else, which sets flag1 true and reports success without
-            // drawing anything.
+            // angle falls to the final else, which reports that and leaves the form open.
             if (rotation_angle_value == 0.0 && angle_between_grid_lines_value == 1.570796326794895)
             {
                 if (m_PlContour != null)
@@ -92,7 +93,7 @@ namespace BelretecEarthWorkPlan
                 g_oAllSurfs[existingSurfaceComboBox].Rotate(Utilities.BasePoint, rotation_angle_value);
             }
             else
-                flag1 = true;
+                EWPApplication.MessageBox(Properties.Resources.PromptGridLinesNotRightAngle);
             // The button status is reset before the success check, so it is updated whether or not
             // drawing succeeded.
             m_buttonclick = ButtonStatus.Others;

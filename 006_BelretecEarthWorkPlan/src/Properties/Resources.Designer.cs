@@ -128,6 +128,15 @@ namespace BelretecEarthWorkPlan.Properties {
         }
 
         /// <summary>
+        ///   Looks up a localized string similar to Only a grid with its lines at a right angle (90°) can be drawn..
+        /// </summary>
+        internal static string PromptGridLinesNotRightAngle {
+            get {
+                return ResourceManager.GetString("PromptGridLinesNotRightAngle", resourceCulture);
+            }
+        }
+
+        /// <summary>
         ///   Looks up a localized string similar to \nPick the grid origin point: .
         /// </summary>
         internal static string PromptPickGridPoint {
