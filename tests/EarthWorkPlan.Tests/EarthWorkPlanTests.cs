@@ -194,6 +194,8 @@ namespace EarthWorkPlan.Tests
         {
             Assert.Equal(30.25 * Utilities.PI / 180, Utilities.StringToAngle2("30°15'"), 12);
             Assert.Equal(Utilities.ERROR, Utilities.StringToAngle2("30°15"));
+            Assert.Equal(-30.26 * Utilities.PI / 180, Utilities.StringToAngle2("-30°15'36\""), 12);
+            Assert.Equal(-(15.5 / 60) * Utilities.PI / 180, Utilities.StringToAngle2("-15'30\""), 12);
             Assert.Equal("2.4", Utilities.RoundVal(2.47, 1, BelretecRoundingType.belretecRoundDown));
             Assert.Equal("-2.5", Utilities.RoundVal(-2.43, 1, BelretecRoundingType.belretecRoundUp));
             Assert.Equal("1.00000000000000E+11", Utilities.RoundVal(1e11, 2, BelretecRoundingType.belretecRoundBasic));

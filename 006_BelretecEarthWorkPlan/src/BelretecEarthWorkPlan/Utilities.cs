@@ -65,6 +65,8 @@ namespace BelretecEarthWorkPlan
             double nSec = 0;
             string str_sec;
             int nFind;
+            // -1 when the leading unit is negative: the units after it then count the same way.
+            double nSign = 1;
 
             try
             {
@@ -107,6 +109,7 @@ namespace BelretecEarthWorkPlan
                             // Once minutes or seconds follow, degrees must be a whole number. Text
                             // like 12.5°30' makes ToInt32 throw, which returns ERROR.
                             nTemp = Convert.ToInt32(str_degree);
+                            if (str_degree.Trim().StartsWith("-")) nSign = -1;
                             value += nTemp;
                             angle = angle.Remove(0, nFind + 1);
                             //minute Setting
@@ -118,8 +121,8 @@ namespace BelretecEarthWorkPlan
                                 {
                                     nMin = Convert.ToInt32(str_min);
                                     // nMin is a double, so this division keeps its fraction: 30
-                                    // minutes adds 0.5.
-                                    value += nMin / 60;
+                                    // minutes adds 0.5 with the sign of the degrees.
+                                    value += nSign * nMin / 60;
 
                                     angle = angle.Remove(0, nFind + 1);
                                     //degree,minute단위는 있지만 second는 없는경우
@@ -130,7 +133,7 @@ namespace BelretecEarthWorkPlan
                                         try
                                         {
                                             nSec = Convert.ToDouble(str_sec);
-                                            value += nSec / 3600;
+                                            value += nSign * nSec / 3600;
 
                                             angle = angle.Remove(0, nFind + 1);
                                             // Any text after the seconds mark makes the whole
@@ -217,6 +220,7 @@ namespace BelretecEarthWorkPlan
                             {
                                 // When seconds follow, minutes must be a whole number.
                                 nMin = Convert.ToInt32(str_min);
+                                if (str_min.Trim().StartsWith("-")) nSign = -1;
                                 value += nMin / 60;
                                 angle = angle.Remove(0, nFind + 1);
 
@@ -228,7 +232,7 @@ namespace BelretecEarthWorkPlan
                                     try
                                     {
                                         nSec = Convert.ToDouble(str_sec);
-                                        value += nSec / 3600;
+                                        value += nSign * nSec / 3600;
 
                                         angle = angle.Remove(0, nFind + 1);
                                         if (angle.Length != 0) return ERROR;
