@@ -274,6 +274,9 @@ namespace BelretecEarthWorkPlan
                                 nSec = Convert.ToDouble(str_sec);
                                 value += nSec / 3600;
 
+                                angle = angle.Remove(0, nFind + 1);
+                                if (angle.Length != 0) return ERROR;
+
                             }
                             catch (System.Exception)
                             {
