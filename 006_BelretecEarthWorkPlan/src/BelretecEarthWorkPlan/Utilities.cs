@@ -575,7 +575,9 @@ namespace BelretecEarthWorkPlan
                 object value)
             {
                 // DropDownControl blocks until the drop-down closes. A selection closes it through
-                // OnSelectedIndexChanged.
+                // OnSelectedIndexChanged. The last edit's selection is cleared first, before there is
+                // a drop-down to close, so a drop-down closed without a pick keeps the value.
+                listBox.ClearSelected();
                 service = (IWindowsFormsEditorService)
                     provider.GetService(typeof(IWindowsFormsEditorService));
 
