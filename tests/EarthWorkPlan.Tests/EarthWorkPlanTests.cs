@@ -1,5 +1,9 @@
 using System;
 using System.Collections.Generic;
+using System.ComponentModel;
+using System.Diagnostics;
+using System.Drawing;
+using System.Drawing.Design;
 using System.Globalization;
 using System.IO;
 using System.Linq;
@@ -73,6 +77,26 @@ namespace EarthWorkPlan.Tests
                 timer.Start();
                 HostSession.Run("EarthWorkPlan", answers);
             }
+        }
+
+        // The user's mouse and keys on the test display (xdotool).
+        private static void Xdo(string args)
+        {
+            using (Process p = Process.Start(new ProcessStartInfo("xdotool", args) { UseShellExecute = false }))
+                p.WaitForExit();
+        }
+
+        private static void Press(Control control, int x, int y)
+        {
+            Point p = control.PointToScreen(new Point(x, y));
+            Xdo("mousemove " + p.X + " " + p.Y + " click 1");
+        }
+
+        /// <summary>A property edited with the plug-in's true/false drop-down.</summary>
+        public class Flag
+        {
+            [Editor(typeof(Utilities.BooleanListBoxEditor), typeof(UITypeEditor))]
+            public string Value { get; set; } = "False";
         }
 
         private static List<Entity> Plan(Func<Entity, bool> kind)
@@ -199,6 +223,38 @@ namespace EarthWorkPlan.Tests
             Assert.Equal("2.4", Utilities.RoundVal(2.47, 1, BelretecRoundingType.belretecRoundDown));
             Assert.Equal("-2.5", Utilities.RoundVal(-2.43, 1, BelretecRoundingType.belretecRoundUp));
             Assert.Equal("1.00000000000000E+11", Utilities.RoundVal(1e11, 2, BelretecRoundingType.belretecRoundBasic));
+        }
+
+        [Fact]
+        public void TrueFalseDropDownClosedWithoutAPickKeepsTheValue()
+        {
+            Flag flag = new Flag();
+            string picked = null;
+            using (Form form = new Form { StartPosition = FormStartPosition.Manual, Location = new Point(100, 100), Size = new Size(400, 300) })
+            using (PropertyGrid grid = new PropertyGrid { Dock = DockStyle.Fill, ToolbarVisible = false, HelpVisible = false, SelectedObject = flag })
+            using (Timer timer = new Timer { Interval = 500 })
+            {
+                form.Controls.Add(grid);
+                // The Value row: its text at (250, 26), its drop-down button at (382, 26); the list opens below it
+                // with True at (280, 42). Pick True, type False, then open the list and click the empty grid.
+                Queue<Action> steps = new Queue<Action>(new Action[]
+                {
+                    () => Press(grid, 382, 26), () => Press(grid, 280, 42), () => picked = flag.Value,
+                    () => Press(grid, 250, 26), () => Xdo("key ctrl+a type False"), () => Xdo("key Return"),
+                    () => Press(grid, 382, 26), () => Press(grid, 50, 200)
+                });
+                timer.Tick += (s, e) =>
+                {
+                    if (steps.Count == 0)
+                        form.Close();
+                    else
+                        steps.Dequeue()();
+                };
+                timer.Start();
+                form.ShowDialog();
+            }
+            Assert.Equal("True", picked);
+            Assert.Equal("False", flag.Value);
         }
     }
 }
