@@ -143,8 +143,10 @@ namespace EarthWorkPlan.Tests
             Assert.Equal(12, Plan(e => e is Line).Count);
         }
 
-        [Fact]
-        public void GridLinesNotAtARightAngleAreRefusedAndTheOldPlanStays()
+        [Theory]
+        [InlineData("0", "60")]
+        [InlineData("30°15", "90")] // no minute mark: the rotation does not read
+        public void AGridThatCannotBeDrawnIsRefusedAndTheOldPlanStays(string rotation, string gridLinesAngle)
         {
             Open(true);
             Run(new string[0], f => Click(f, "CreateButton"));
@@ -153,7 +155,12 @@ namespace EarthWorkPlan.Tests
             HostSession.Out = output;
             try
             {
-                Run(new string[0], f => { Find(f, "GridLinesAngleTextBox").Text = "60"; Click(f, "CreateButton"); });
+                Run(new string[0], f =>
+                {
+                    Find(f, "RotationAngleTextBox").Text = rotation;
+                    Find(f, "GridLinesAngleTextBox").Text = gridLinesAngle;
+                    Click(f, "CreateButton");
+                });
             }
             finally
             {

@@ -43,7 +43,7 @@ namespace BelretecEarthWorkPlan
             // Entities already drawn for this existing@finished surface pair are removed first, so
             // running again replaces the plan rather than adding a second one; a grid that cannot be
             // drawn keeps the old plan.
-            if (angle_between_grid_lines_value == 1.570796326794895)
+            if (angle_between_grid_lines_value == 1.570796326794895 && rotation_angle_value != Utilities.ERROR)
                 DeleteThisEarthWorkEntities(ref Utilities.EarthWorkSetting, earthWorkEntityName);
             Utilities.EarthWorkSetting.XSpace = Convert.ToDouble(horizontal_interval.TrimEnd('\''));
             Utilities.EarthWorkSetting.YSpace = Convert.ToDouble(vertical_interval.TrimEnd('\''));
@@ -59,7 +59,8 @@ namespace BelretecEarthWorkPlan
             ProgressBar empty = new ProgressBar();
             ProgressBar creatingPlanProgressBar = CreatingPlanProgressBar;
             // Only a right angle between grid lines (pi/2, compared exactly) is drawn; any other
-            // angle falls to the final else, which reports that and leaves the form open.
+            // angle, or a rotation angle that did not read (ERROR), falls to the final else, which
+            // reports that and leaves the form open.
             if (rotation_angle_value == 0.0 && angle_between_grid_lines_value == 1.570796326794895)
             {
                 if (m_PlContour != null)
@@ -67,7 +68,7 @@ namespace BelretecEarthWorkPlan
                 else
                     flag1 = DrawEarthWorkSurf(existingSurfaceComboBox, finishedSurfaceComboBox, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
             }
-            else if (angle_between_grid_lines_value == 1.570796326794895)
+            else if (angle_between_grid_lines_value == 1.570796326794895 && rotation_angle_value != Utilities.ERROR)
             {
                 Utilities.BasePoint[0] = Convert.ToDouble(GridPointXTextBox.Text.TrimEnd('\''));
                 Utilities.BasePoint[1] = Convert.ToDouble(GridPointYTextBox.Text.TrimEnd('\''));
@@ -93,7 +94,7 @@ namespace BelretecEarthWorkPlan
                 g_oAllSurfs[existingSurfaceComboBox].Rotate(Utilities.BasePoint, rotation_angle_value);
             }
             else
-                EWPApplication.MessageBox(Properties.Resources.PromptGridLinesNotRightAngle);
+                EWPApplication.MessageBox(Properties.Resources.PromptGridCannotBeDrawn);
             // The button status is reset before the success check, so it is updated whether or not
             // drawing succeeded.
             m_buttonclick = ButtonStatus.Others;

@@ -128,11 +128,11 @@ namespace BelretecEarthWorkPlan.Properties {
         }
 
         /// <summary>
-        ///   Looks up a localized string similar to Only a grid with its lines at a right angle (90°) can be drawn..
+        ///   Looks up a localized string similar to The grid cannot be drawn: its rotation must be an angle and its lines must meet at a right angle (90°)..
         /// </summary>
-        internal static string PromptGridLinesNotRightAngle {
+        internal static string PromptGridCannotBeDrawn {
             get {
-                return ResourceManager.GetString("PromptGridLinesNotRightAngle", resourceCulture);
+                return ResourceManager.GetString("PromptGridCannotBeDrawn", resourceCulture);
             }
         }
 
