@@ -187,14 +187,16 @@ namespace EarthWorkPlan.Tests
             Assert.Equal(11.0, EWPApplication.BelretecXDocument.Surfaces["FG"].FindElevationAtXY(25, 15));
         }
 
-        [Fact]
-        public void FindBasePointGivesThePointJustOffTheSurfaceOnTheSectionLine()
+        [Theory]
+        [InlineData("EG")] // four points: the middle one is (20, 20)
+        [InlineData("T")]  // three points at z = 50: the middle one is (20, 0)
+        public void FindBasePointGivesThePointJustOffTheSurfaceOnTheSectionLine(string surface)
         {
-            Open(true);
+            Open(true, ",{\"type\":\"Surface\",\"name\":\"T\",\"points\":[[0,0,50],[20,0,50],[0,20,50]],\"triangles\":[[0,1,2]]}");
             using (EarthWorkConstructionPlanUI form = new EarthWorkConstructionPlanUI())
             {
-                // The middle point (20, 20) of EG; the line through it drops until it clears the surface.
-                System.Threading.Tasks.Task<double[]> find = System.Threading.Tasks.Task.Run(() => form.FindBasePoint("EG"));
+                // The line through the middle point drops until it clears the surface.
+                System.Threading.Tasks.Task<double[]> find = System.Threading.Tasks.Task.Run(() => form.FindBasePoint(surface));
                 Assert.True(find.Wait(10000), "FindBasePoint did not return");
                 Assert.Equal(20.0, find.Result[0], 9);
                 Assert.InRange(find.Result[1], -1.5, -1e-9);

@@ -114,10 +114,9 @@ namespace BelretecEarthWorkPlan
             double[] dGridCoordinates = (double[])g_oAllSurf.Points;
             int num = dGridCoordinates.Length;
             double[] dCoordinates = new double[4];
-            // Takes the middle entry of the flat coordinate array as x and the next entry as y;
-            // with an odd length or a layout other than x,y pairs these may not form one point.
-            dCoordinates[0] = dGridCoordinates[num / 2];
-            dCoordinates[1] = dGridCoordinates[num / 2 + 1];
+            // Takes x and y of the middle point of the flat x,y,z coordinate array.
+            dCoordinates[0] = dGridCoordinates[num / 6 * 3];
+            dCoordinates[1] = dGridCoordinates[num / 6 * 3 + 1];
             dCoordinates[2] = dCoordinates[0] + 100.0;
             dCoordinates[3] = dCoordinates[1];
             AcadLWPolyline acadLwPolyline = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
