@@ -173,6 +173,18 @@ namespace EarthWorkPlan.Tests
         }
 
         [Fact]
+        public void AnIntervalThatDoesNotReadKeepsTheOldPlan()
+        {
+            Open(true);
+            Run(new string[0], f => Click(f, "CreateButton"));
+            Assert.Throws<FormatException>(() => Run(new string[0], f => { Find(f, "HorizontalIntervalTextBox").Text = "1O"; Click(f, "CreateButton"); }));
+            // The dialog's message loop ended with the exception: its last messages go through here, not in the
+            // next test's dialog.
+            System.Windows.Forms.Application.DoEvents();
+            Assert.Equal("125.00", Total("Total fill: "));
+        }
+
+        [Fact]
         public void RotatedGridLiesOnTheTurnedGridAndTheSurfacesTurnBack()
         {
             Open(false);

@@ -40,13 +40,13 @@ namespace BelretecEarthWorkPlan
             string existingSurfaceComboBox = ExistingSurfaceComboBox.Text;
             string finishedSurfaceComboBox = FinishedSurfaceComboBox.Text;
             string earthWorkEntityName = existingSurfaceComboBox + "@" + finishedSurfaceComboBox;
-            // Entities already drawn for this existing@finished surface pair are removed first, so
-            // running again replaces the plan rather than adding a second one; a grid that cannot be
-            // drawn keeps the old plan.
-            if (angle_between_grid_lines_value == 1.570796326794895 && rotation_angle_value != Utilities.ERROR)
-                DeleteThisEarthWorkEntities(ref Utilities.EarthWorkSetting, earthWorkEntityName);
             Utilities.EarthWorkSetting.XSpace = Convert.ToDouble(horizontal_interval.TrimEnd('\''));
             Utilities.EarthWorkSetting.YSpace = Convert.ToDouble(vertical_interval.TrimEnd('\''));
+            // Entities already drawn for this existing@finished surface pair are removed once the
+            // intervals have read, so running again replaces the plan rather than adding a second
+            // one; a grid that cannot be drawn keeps the old plan.
+            if (angle_between_grid_lines_value == 1.570796326794895 && rotation_angle_value != Utilities.ERROR)
+                DeleteThisEarthWorkEntities(ref Utilities.EarthWorkSetting, earthWorkEntityName);
             Utilities.EarthWorkSetting.DrawHorVerStatTable = statistical_table;
             Utilities.EarthWorkSetting.DrawStatGridSpace = distance_lable;
             if (method == Properties.Resources.NameAccuracyMethod)
