@@ -185,6 +185,15 @@ namespace EarthWorkPlan.Tests
         }
 
         [Fact]
+        public void AnOriginInFeetPlacesTheGrid()
+        {
+            Open(true);
+            Run(new string[0], f => { Find(f, "GridPointXTextBox").Text = "5'"; Click(f, "CreateButton"); });
+            // Nodes at x = 5 and 15 only.
+            Assert.Equal(new[] { 5.0, 15.0 }, Plan(e => e is Line).SelectMany(l => new[] { ((Line)l).StartPoint.X, ((Line)l).EndPoint.X }).Distinct().OrderBy(x => x));
+        }
+
+        [Fact]
         public void RotatedGridLiesOnTheTurnedGridAndTheSurfacesTurnBack()
         {
             Open(false);

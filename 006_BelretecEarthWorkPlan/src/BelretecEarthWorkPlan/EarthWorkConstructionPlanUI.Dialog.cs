@@ -86,8 +86,8 @@ namespace BelretecEarthWorkPlan
         /// </summary>
         private void Input_Changed(object sender, EventArgs e)
         {
-            double.TryParse(GridPointXTextBox.Text, out m_nGridOriX);
-            double.TryParse(GridPointYTextBox.Text, out m_nGridOriY);
+            double.TryParse(GridPointXTextBox.Text.TrimEnd('\''), out m_nGridOriX);
+            double.TryParse(GridPointYTextBox.Text.TrimEnd('\''), out m_nGridOriY);
             horizontal_interval = HorizontalIntervalTextBox.Text;
             vertical_interval = VerticalIntervalTextBox.Text;
             rotation_angle_value = Utilities.StringToAngle2(RotationAngleTextBox.Text);
