@@ -1,5 +1,9 @@
 using System;
 using System.Collections.Generic;
+using System.ComponentModel;
+using System.Diagnostics;
+using System.Drawing;
+using System.Drawing.Design;
 using System.Globalization;
 using System.IO;
 using System.Linq;
@@ -75,6 +79,26 @@ namespace EarthWorkPlan.Tests
             }
         }
 
+        // The user's mouse and keys on the test display (xdotool).
+        private static void Xdo(string args)
+        {
+            using (Process p = Process.Start(new ProcessStartInfo("xdotool", args) { UseShellExecute = false }))
+                p.WaitForExit();
+        }
+
+        private static void Press(Control control, int x, int y)
+        {
+            Point p = control.PointToScreen(new Point(x, y));
+            Xdo("mousemove " + p.X + " " + p.Y + " click 1");
+        }
+
+        /// <summary>A property edited with the plug-in's true/false drop-down.</summary>
+        public class Flag
+        {
+            [Editor(typeof(Utilities.BooleanListBoxEditor), typeof(UITypeEditor))]
+            public string Value { get; set; } = "False";
+        }
+
         private static List<Entity> Plan(Func<Entity, bool> kind)
         {
             Database db = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database;
@@ -119,6 +143,56 @@ namespace EarthWorkPlan.Tests
             Assert.Equal(12, Plan(e => e is Line).Count);
         }
 
+        [Theory]
+        [InlineData("0", "60")]
+        [InlineData("30°15", "90")] // no minute mark: the rotation does not read
+        public void AGridThatCannotBeDrawnIsRefusedAndTheOldPlanStays(string rotation, string gridLinesAngle)
+        {
+            Open(true);
+            Run(new string[0], f => Click(f, "CreateButton"));
+            StringWriter output = new StringWriter();
+            TextWriter standardOutput = HostSession.Out;
+            HostSession.Out = output;
+            try
+            {
+                Run(new string[0], f =>
+                {
+                    Find(f, "RotationAngleTextBox").Text = rotation;
+                    Find(f, "GridLinesAngleTextBox").Text = gridLinesAngle;
+                    Click(f, "CreateButton");
+                });
+            }
+            finally
+            {
+                HostSession.Out = standardOutput;
+            }
+
+            Assert.DoesNotContain("has been created", output.ToString());
+            Assert.Equal("125.00", Total("Total fill: "));
+            Assert.Equal(12, Plan(e => e is Line).Count);
+        }
+
+        [Fact]
+        public void AnIntervalThatDoesNotReadKeepsTheOldPlan()
+        {
+            Open(true);
+            Run(new string[0], f => Click(f, "CreateButton"));
+            Assert.Throws<FormatException>(() => Run(new string[0], f => { Find(f, "HorizontalIntervalTextBox").Text = "1O"; Click(f, "CreateButton"); }));
+            // The dialog's message loop ended with the exception: its last messages go through here, not in the
+            // next test's dialog.
+            System.Windows.Forms.Application.DoEvents();
+            Assert.Equal("125.00", Total("Total fill: "));
+        }
+
+        [Fact]
+        public void AnOriginInFeetPlacesTheGrid()
+        {
+            Open(true);
+            Run(new string[0], f => { Find(f, "GridPointXTextBox").Text = "5'"; Click(f, "CreateButton"); });
+            // Nodes at x = 5 and 15 only.
+            Assert.Equal(new[] { 5.0, 15.0 }, Plan(e => e is Line).SelectMany(l => new[] { ((Line)l).StartPoint.X, ((Line)l).EndPoint.X }).Distinct().OrderBy(x => x));
+        }
+
         [Fact]
         public void RotatedGridLiesOnTheTurnedGridAndTheSurfacesTurnBack()
         {
@@ -132,6 +206,22 @@ namespace EarthWorkPlan.Tests
                 foreach (var p in new[] { line.StartPoint, line.EndPoint })
                     Assert.True(p.X > -1e-9 && p.X < 30 + 1e-9 && p.Y > -1e-9 && p.Y < 20 + 1e-9, p.ToString());
             Assert.Equal(11.0, EWPApplication.BelretecXDocument.Surfaces["FG"].FindElevationAtXY(25, 15));
+        }
+
+        [Theory]
+        [InlineData("EG")] // four points: the middle one is (20, 20)
+        [InlineData("T")]  // three points at z = 50: the middle one is (20, 0)
+        public void FindBasePointGivesThePointJustOffTheSurfaceOnTheSectionLine(string surface)
+        {
+            Open(true, ",{\"type\":\"Surface\",\"name\":\"T\",\"points\":[[0,0,50],[20,0,50],[0,20,50]],\"triangles\":[[0,1,2]]}");
+            using (EarthWorkConstructionPlanUI form = new EarthWorkConstructionPlanUI())
+            {
+                // The line through the middle point drops until it clears the surface.
+                System.Threading.Tasks.Task<double[]> find = System.Threading.Tasks.Task.Run(() => form.FindBasePoint(surface));
+                Assert.True(find.Wait(10000), "FindBasePoint did not return");
+                Assert.Equal(20.0, find.Result[0], 9);
+                Assert.InRange(find.Result[1], -1.5, -1e-9);
+            }
         }
 
         [Fact]
@@ -158,9 +248,43 @@ namespace EarthWorkPlan.Tests
         {
             Assert.Equal(30.25 * Utilities.PI / 180, Utilities.StringToAngle2("30°15'"), 12);
             Assert.Equal(Utilities.ERROR, Utilities.StringToAngle2("30°15"));
+            Assert.Equal(-30.26 * Utilities.PI / 180, Utilities.StringToAngle2("-30°15'36\""), 12);
+            Assert.Equal(-(15.5 / 60) * Utilities.PI / 180, Utilities.StringToAngle2("-15'30\""), 12);
             Assert.Equal("2.4", Utilities.RoundVal(2.47, 1, BelretecRoundingType.belretecRoundDown));
             Assert.Equal("-2.5", Utilities.RoundVal(-2.43, 1, BelretecRoundingType.belretecRoundUp));
             Assert.Equal("1.00000000000000E+11", Utilities.RoundVal(1e11, 2, BelretecRoundingType.belretecRoundBasic));
+        }
+
+        [Fact]
+        public void TrueFalseDropDownClosedWithoutAPickKeepsTheValue()
+        {
+            Flag flag = new Flag();
+            string picked = null;
+            using (Form form = new Form { StartPosition = FormStartPosition.Manual, Location = new Point(100, 100), Size = new Size(400, 300) })
+            using (PropertyGrid grid = new PropertyGrid { Dock = DockStyle.Fill, ToolbarVisible = false, HelpVisible = false, SelectedObject = flag })
+            using (Timer timer = new Timer { Interval = 500 })
+            {
+                form.Controls.Add(grid);
+                // The Value row: its text at (250, 26), its drop-down button at (382, 26); the list opens below it
+                // with True at (280, 42). Pick True, type False, then open the list and click the empty grid.
+                Queue<Action> steps = new Queue<Action>(new Action[]
+                {
+                    () => Press(grid, 382, 26), () => Press(grid, 280, 42), () => picked = flag.Value,
+                    () => Press(grid, 250, 26), () => Xdo("key ctrl+a type False"), () => Xdo("key Return"),
+                    () => Press(grid, 382, 26), () => Press(grid, 50, 200)
+                });
+                timer.Tick += (s, e) =>
+                {
+                    if (steps.Count == 0)
+                        form.Close();
+                    else
+                        steps.Dequeue()();
+                };
+                timer.Start();
+                form.ShowDialog();
+            }
+            Assert.Equal("True", picked);
+            Assert.Equal("False", flag.Value);
         }
     }
 }

@@ -40,11 +40,13 @@ namespace BelretecEarthWorkPlan
             string existingSurfaceComboBox = ExistingSurfaceComboBox.Text;
             string finishedSurfaceComboBox = FinishedSurfaceComboBox.Text;
             string earthWorkEntityName = existingSurfaceComboBox + "@" + finishedSurfaceComboBox;
-            // Entities already drawn for this existing@finished surface pair are removed first, so
-            // running again replaces the plan rather than adding a second one.
-            DeleteThisEarthWorkEntities(ref Utilities.EarthWorkSetting, earthWorkEntityName);
             Utilities.EarthWorkSetting.XSpace = Convert.ToDouble(horizontal_interval.TrimEnd('\''));
             Utilities.EarthWorkSetting.YSpace = Convert.ToDouble(vertical_interval.TrimEnd('\''));
+            // Entities already drawn for this existing@finished surface pair are removed once the
+            // intervals have read, so running again replaces the plan rather than adding a second
+            // one; a grid that cannot be drawn keeps the old plan.
+            if (angle_between_grid_lines_value == 1.570796326794895 && rotation_angle_value != Utilities.ERROR)
+                DeleteThisEarthWorkEntities(ref Utilities.EarthWorkSetting, earthWorkEntityName);
             Utilities.EarthWorkSetting.DrawHorVerStatTable = statistical_table;
             Utilities.EarthWorkSetting.DrawStatGridSpace = distance_lable;
             if (method == Properties.Resources.NameAccuracyMethod)
@@ -57,8 +59,8 @@ namespace BelretecEarthWorkPlan
             ProgressBar empty = new ProgressBar();
             ProgressBar creatingPlanProgressBar = CreatingPlanProgressBar;
             // Only a right angle between grid lines (pi/2, compared exactly) is drawn; any other
-            // angle falls to the final else, which sets flag1 true and reports success without
-            // drawing anything.
+            // angle, or a rotation angle that did not read (ERROR), falls to the final else, which
+            // reports that and leaves the form open.
             if (rotation_angle_value == 0.0 && angle_between_grid_lines_value == 1.570796326794895)
             {
                 if (m_PlContour != null)
@@ -66,7 +68,7 @@ namespace BelretecEarthWorkPlan
                 else
                     flag1 = DrawEarthWorkSurf(existingSurfaceComboBox, finishedSurfaceComboBox, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
             }
-            else if (angle_between_grid_lines_value == 1.570796326794895)
+            else if (angle_between_grid_lines_value == 1.570796326794895 && rotation_angle_value != Utilities.ERROR)
             {
                 Utilities.BasePoint[0] = Convert.ToDouble(GridPointXTextBox.Text.TrimEnd('\''));
                 Utilities.BasePoint[1] = Convert.ToDouble(GridPointYTextBox.Text.TrimEnd('\''));
@@ -92,7 +94,7 @@ namespace BelretecEarthWorkPlan
                 g_oAllSurfs[existingSurfaceComboBox].Rotate(Utilities.BasePoint, rotation_angle_value);
             }
             else
-                flag1 = true;
+                EWPApplication.MessageBox(Properties.Resources.PromptGridCannotBeDrawn);
             // The button status is reset before the success check, so it is updated whether or not
             // drawing succeeded.
             m_buttonclick = ButtonStatus.Others;
@@ -112,10 +114,9 @@ namespace BelretecEarthWorkPlan
             double[] dGridCoordinates = (double[])g_oAllSurf.Points;
             int num = dGridCoordinates.Length;
             double[] dCoordinates = new double[4];
-            // Takes the middle entry of the flat coordinate array as x and the next entry as y;
-            // with an odd length or a layout other than x,y pairs these may not form one point.
-            dCoordinates[0] = dGridCoordinates[num / 2];
-            dCoordinates[1] = dGridCoordinates[num / 2 + 1];
+            // Takes x and y of the middle point of the flat x,y,z coordinate array.
+            dCoordinates[0] = dGridCoordinates[num / 6 * 3];
+            dCoordinates[1] = dGridCoordinates[num / 6 * 3 + 1];
             dCoordinates[2] = dCoordinates[0] + 100.0;
             dCoordinates[3] = dCoordinates[1];
             AcadLWPolyline acadLwPolyline = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
@@ -128,13 +129,20 @@ namespace BelretecEarthWorkPlan
             // The second polyline is turned a further pi/2, perpendicular to the first.
             plArc.Rotate(numArray, rotation_angle_value + 1.570796326794895);
             double moveDistance = 0.1;
-            // The loop has no exit, so this method never returns a value.
+            // The line moves off the surface along the section line; the start of the first line that
+            // no longer crosses the surface is the base point.
             while (true)
             {
                 object intersectPoints = g_oAllSurf.IntersectWith(acadLwPolyline, AcExtendOption.acExtendBoth);
-                // Each pass moves the line 0.1 further along the normal to the rotated direction,
-                // so after n passes the offset is 0.1*n; for an angle of 0 the start drops by that
-                // amount in y.
+                if (((double[])intersectPoints).Length == 0)
+                {
+                    acadLwPolyline.Delete();
+                    plArc.Delete();
+                    return numArray;
+                }
+                // Each pass moves the line along the normal to the rotated direction, 0.1 further
+                // than the pass before, so after n passes the offset is 0.05*n*(n+1); for an angle
+                // of 0 the start drops by that amount in y.
                 dCoordinates[0] = ((double[])acadLwPolyline.Coordinates)[0] + moveDistance * Math.Sin(rotation_angle_value);
                 dCoordinates[1] = ((double[])acadLwPolyline.Coordinates)[1] - moveDistance * Math.Cos(rotation_angle_value);
                 dCoordinates[2] = dCoordinates[0] + 100.0;

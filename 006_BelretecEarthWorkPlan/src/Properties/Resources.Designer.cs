@@ -128,6 +128,15 @@ namespace BelretecEarthWorkPlan.Properties {
         }
 
         /// <summary>
+        ///   Looks up a localized string similar to The grid cannot be drawn: its rotation must be an angle and its lines must meet at a right angle (90°)..
+        /// </summary>
+        internal static string PromptGridCannotBeDrawn {
+            get {
+                return ResourceManager.GetString("PromptGridCannotBeDrawn", resourceCulture);
+            }
+        }
+
+        /// <summary>
         ///   Looks up a localized string similar to \nPick the grid origin point: .
         /// </summary>
         internal static string PromptPickGridPoint {
