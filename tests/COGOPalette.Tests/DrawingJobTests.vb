@@ -11,11 +11,10 @@ Public Class DrawingJobTests
         End Using
     End Function
 
-    <Fact>
-    Public Sub CreateFromPolylineThenAddPolylineAndCogoPoints()
+    ''' <summary>Draws a line east, then a counter-clockwise quarter arc (bulge tan(22.5 deg)) north; its handle.</summary>
+    Friend Shared Function LineAndQuarterArc() As String
         Dim handle As String = Nothing
         Ui.Run(Sub()
-                   ' A line east, then a counter-clockwise quarter arc (bulge tan(22.5 deg)) north.
                    Dim pl As New Polyline()
                    pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
                    pl.AddVertexAt(1, New Point2d(100, 0), Math.Tan(Math.PI / 8), 0, 0)
@@ -23,6 +22,12 @@ Public Class DrawingJobTests
                    Util.CommitEnt(pl)
                    handle = pl.Handle.ToString()
                End Sub)
+        Return handle
+    End Function
+
+    <Fact>
+    Public Sub CreateFromPolylineThenAddPolylineAndCogoPoints()
+        Dim handle As String = LineAndQuarterArc()
         Dim rows() As String = Nothing, points As Integer, plines As Integer, numbered As String = Nothing
         Ui.Run(Sub()
                    Ui.Page().CreateFromPolyline.PerformClick()

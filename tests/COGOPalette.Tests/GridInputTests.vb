@@ -127,16 +127,7 @@ Public Class GridInputTests
 
     <Fact>
     Public Sub AnArcFromAPolylineTakesATypedRadius()
-        Dim handle As String = Nothing, c() As String = Nothing
-        Ui.Run(Sub()
-                   ' A line east, then a counter-clockwise quarter arc north.
-                   Dim pl As New Autodesk.AutoCAD.DatabaseServices.Polyline()
-                   pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
-                   pl.AddVertexAt(1, New Point2d(100, 0), Math.Tan(Math.PI / 8), 0, 0)
-                   pl.AddVertexAt(2, New Point2d(100, 100), 0, 0, 0)
-                   Util.CommitEnt(pl)
-                   handle = pl.Handle.ToString()
-               End Sub)
+        Dim handle As String = DrawingJobTests.LineAndQuarterArc(), c() As String = Nothing
         Ui.Run(Sub()
                    Ui.Page().CreateFromPolyline.PerformClick()
                    Type(2, 8, "-50")
