@@ -45,7 +45,8 @@ namespace BelretecEarthWorkPlan
             // Entities already drawn for this existing@finished surface pair are removed once the
             // intervals have read, so running again replaces the plan rather than adding a second
             // one; a grid that cannot be drawn keeps the old plan.
-            if (angle_between_grid_lines_value == 1.570796326794895 && rotation_angle_value != Utilities.ERROR)
+            bool drawable = angle_between_grid_lines_value == 1.570796326794895 && rotation_angle_value != Utilities.ERROR;
+            if (drawable)
                 DeleteThisEarthWorkEntities(ref Utilities.EarthWorkSetting, earthWorkEntityName);
             Utilities.EarthWorkSetting.DrawHorVerStatTable = statistical_table;
             Utilities.EarthWorkSetting.DrawStatGridSpace = distance_lable;
@@ -68,7 +69,7 @@ namespace BelretecEarthWorkPlan
                 else
                     flag1 = DrawEarthWorkSurf(existingSurfaceComboBox, finishedSurfaceComboBox, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
             }
-            else if (angle_between_grid_lines_value == 1.570796326794895 && rotation_angle_value != Utilities.ERROR)
+            else if (drawable)
             {
                 Utilities.BasePoint[0] = Convert.ToDouble(GridPointXTextBox.Text.TrimEnd('\''));
                 Utilities.BasePoint[1] = Convert.ToDouble(GridPointYTextBox.Text.TrimEnd('\''));
