@@ -52,6 +52,17 @@ namespace SwitchTable.Tests
             Directory.Delete(dir, true);
         }
 
+        /// <summary>Adds a one-column preset "Yard" to the catalogue; returns the catalogue as it was.</summary>
+        protected static string AddYardPreset()
+        {
+            var doc = new System.Xml.XmlDocument();
+            doc.Load(Functions.tt_catalog);
+            string before = doc.OuterXml;
+            doc.DocumentElement.InnerXml += "<Yard><Attr0 name=\"Name\" proxyName=\"Name\" /></Yard>";
+            doc.Save(Functions.tt_catalog);
+            return before;
+        }
+
         /// <summary>Runs c3d_switchtable: once its dialog shows, fill sets it up and Draw is clicked.</summary>
         protected static void RunDialog(Action<CreateTable> fill, params string[] answers)
         {

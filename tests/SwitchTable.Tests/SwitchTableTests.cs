@@ -126,11 +126,7 @@ namespace SwitchTable.Tests
         [Fact]
         public void PresetGoneFromCatalogue_OtherTablesRedrawnOnce()
         {
-            var doc = new XmlDocument();
-            doc.Load(Functions.tt_catalog);
-            string standard = doc.OuterXml;
-            doc.DocumentElement.InnerXml += "<Yard><Attr0 name=\"Name\" proxyName=\"Name\" /></Yard>";
-            doc.Save(Functions.tt_catalog);
+            string standard = AddYardPreset();
             RunDialog(f => { }, "10,200");
             RunDialog(f => Find<ComboBox>(f, "comboBoxPreset").SelectedItem = "Yard", "0,0");
             File.WriteAllText(Functions.tt_catalog, standard);
@@ -190,10 +186,7 @@ namespace SwitchTable.Tests
         [Fact]
         public void EmptiedPreset_KeptBySaveAndByOk()
         {
-            var doc = new XmlDocument();
-            doc.Load(Functions.tt_catalog);
-            doc.DocumentElement.InnerXml += "<Yard><Attr0 name=\"Name\" proxyName=\"Name\" /></Yard>";
-            doc.Save(Functions.tt_catalog);
+            AddYardPreset();
             using (var f = new EditTable())
             {
                 f.Show();
@@ -206,6 +199,7 @@ namespace SwitchTable.Tests
                 Find<Button>(f, "btnOK").PerformClick();
             }
 
+            var doc = new XmlDocument();
             doc.Load(Functions.tt_catalog);
             Assert.Equal(new[] { "Standard:0", "Yard:0" }, doc.DocumentElement.ChildNodes.Cast<XmlNode>().Select(n => n.Name + ":" + n.ChildNodes.Count));
             Assert.Equal(1, Messages); // the replaced table
@@ -248,10 +242,7 @@ namespace SwitchTable.Tests
         [Fact]
         public void CancelInPresetEditor_KeepsTheChosenPreset()
         {
-            var doc = new XmlDocument();
-            doc.Load(Functions.tt_catalog);
-            doc.DocumentElement.InnerXml += "<Yard><Attr0 name=\"Name\" proxyName=\"Name\" /></Yard>";
-            doc.Save(Functions.tt_catalog);
+            AddYardPreset();
             System.EventHandler cancel = null;
             cancel = (s, e) =>
             {
