@@ -41,7 +41,7 @@ namespace TelsaraExample
             Console.WriteLine("heartbeat: {0}, state {1}", beat.Outcome, beat.State);
             var worker = client.Execute(new WorkerGetByIdRequest(workerId)).Worker;
             Console.WriteLine("worker {0}: family {1}, state {2}, updated {3:u}, owner {4}", worker.Id, worker.Family, worker.State, worker.UpdatedAt, worker.Owner.LoginName);
-            var family = client.Execute(new WorkerGetByFamilyRequest_CheatSheet("example-family"));
+            var family = client.Execute(new WorkerGetByFamilyRequest("example-family"));
             Console.WriteLine("family example-family: {0} page(s), workers {1}", family.Pages, string.Join(", ", family.Workers.Select(w => w.Id)));
             client.Execute(new WorkerUnregisterRequest(workerId));
             Console.WriteLine("unregister worker {0}: done", workerId);

@@ -85,7 +85,7 @@ namespace TELSARA.Tests
             string[] ids = { Register(family), Register(family) };
             Register();
 
-            var response = _client.Execute(new WorkerGetByFamilyRequest_CheatSheet(family));
+            var response = _client.Execute(new WorkerGetByFamilyRequest(family));
 
             Assert.Equal(1, response.Pages);
             Assert.Equal(ids.OrderBy(i => i), response.Workers.Select(w => w.Id).OrderBy(i => i));

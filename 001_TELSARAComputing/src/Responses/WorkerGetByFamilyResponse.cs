@@ -8,7 +8,7 @@ namespace TELSARA.Computing.Responses
     /// <summary>
     /// One page of workers in a family, along with the total number of pages available.
     /// </summary>
-    public class WorkerGetByFamilyResponse_CheatSheet : HydrogenResponse
+    public class WorkerGetByFamilyResponse : HydrogenResponse
     {
         [JsonProperty("pages")]
         public Int32 Pages { get; set; }

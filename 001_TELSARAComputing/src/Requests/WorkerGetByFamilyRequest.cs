@@ -8,7 +8,7 @@ namespace TELSARA.Computing.Requests
     /// <summary>
     /// Queries workers by family and sets the bypass header by default.
     /// </summary>
-    public class WorkerGetByFamilyRequest_CheatSheet : HydrogenRequest<WorkerGetByFamilyResponse_CheatSheet>
+    public class WorkerGetByFamilyRequest : HydrogenRequest<WorkerGetByFamilyResponse>
     {
         #region Properties
 
@@ -17,7 +17,7 @@ namespace TELSARA.Computing.Requests
         #endregion
 
         #region Constructor
-        public WorkerGetByFamilyRequest_CheatSheet(string familyId)
+        public WorkerGetByFamilyRequest(string familyId)
         {
             FamilyId = familyId;
             // Set in the constructor, so the bypass header is true unless the caller changes it.
