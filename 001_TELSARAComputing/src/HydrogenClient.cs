@@ -197,8 +197,7 @@ namespace TELSARA.Computing
                 {
                     using (var streamReader = new StreamReader(httpResponse.GetResponseStream(), Encoding.UTF8))
                     {
-                        var response = streamReader.ReadToEnd();
-                        return response;
+                        return streamReader.ReadToEnd();
                     }
                 }
             }

@@ -34,9 +34,7 @@ namespace TELSARA.Computing.Requests
         /// </summary>
         protected ParameterDictionary _CreateDefaultUrlPamaters()
         {
-            ParameterDictionary p = new ParameterDictionary();
-
-            return p;
+            return new ParameterDictionary();
         }
 
         /// <summary>

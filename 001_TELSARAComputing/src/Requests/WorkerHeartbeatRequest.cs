@@ -46,8 +46,7 @@ namespace TELSARA.Computing.Requests
         public override string GetUrl()
         {
             // The id is placed in the path unescaped and formatted with the invariant culture.
-            var requestUri = string.Format(CultureInfo.InvariantCulture, "/worker/v2/heartbeat/{0}", WorkerId);
-            return requestUri;
+            return string.Format(CultureInfo.InvariantCulture, "/worker/v2/heartbeat/{0}", WorkerId);
         }
 
         public override HttpMethod GetHttpMethod()
@@ -71,9 +70,7 @@ namespace TELSARA.Computing.Requests
 
         public override IDictionary<string, string> GetUrlParameters()
         {
-            var parameters = base.GetUrlParameters();
-
-            return parameters;
+            return base.GetUrlParameters();
         }
 
         public override void Validate()

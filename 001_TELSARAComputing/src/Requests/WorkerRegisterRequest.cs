@@ -53,8 +53,7 @@ namespace TELSARA.Computing.Requests
         public override string GetUrl()
         {
             // This is the same path as unregister; only the HTTP method tells the two calls apart.
-            var requestUri = string.Format(CultureInfo.InvariantCulture, "/worker/v2/{0}", WorkerId);
-            return requestUri;
+            return string.Format(CultureInfo.InvariantCulture, "/worker/v2/{0}", WorkerId);
         }
 
         public override HttpMethod GetHttpMethod()

@@ -30,8 +30,7 @@ namespace TELSARA.Computing.Requests
         {
             // Without a valid WorkerId this would resolve to the bare worker path, so Validate
             // guards it.
-            var requestUri = string.Format(CultureInfo.InvariantCulture, "/worker/v2/{0}", WorkerId);
-            return requestUri;
+            return string.Format(CultureInfo.InvariantCulture, "/worker/v2/{0}", WorkerId);
         }
 
         public override HttpMethod GetHttpMethod()
