@@ -27,7 +27,7 @@ namespace TELSARA.Computing
             {
                 if (httpResponse == null)
                 {
-                    throw new HydrogenApiException("Hydrogen REST API return an unknow web exception.", webException);
+                    throw new HydrogenApiException(ErrorMessages.UnknowWebException, webException);
                 }
 
                 // Reading the body may itself fail; that case is reported the same way as an
@@ -43,7 +43,7 @@ namespace TELSARA.Computing
                 }
                 catch
                 {
-                    throw new HydrogenApiException("Hydrogen REST API return an unknow web exception.", webException);
+                    throw new HydrogenApiException(ErrorMessages.UnknowWebException, webException);
                 }
             }
 
@@ -51,19 +51,19 @@ namespace TELSARA.Computing
             // that return.
             if (_httpStatusCode == HttpStatusCode.InternalServerError)
             {
-                throw new HydrogenApiException("Hydrogen REST API internal failure while processing the request.", webException);
+                throw new HydrogenApiException(ErrorMessages.InternalServerError, webException);
             }
             else if (_httpStatusCode == HttpStatusCode.Forbidden)
             {
-                throw new InvalidOAuthCredentialsException("Unable or failed to validate the provided OAUTH credentials.", webException);
+                throw new InvalidOAuthCredentialsException(ErrorMessages.InvalidOAuthCredentials, webException);
             }
             else if (_httpStatusCode == HttpStatusCode.MethodNotAllowed)
             {
-                throw new NoPermissionException("The credentials check failed or the access was denied.", webException);
+                throw new NoPermissionException(ErrorMessages.NoPermission, webException);
             }
             else if (_httpStatusCode == HttpStatusCode.NotAcceptable)
             {
-                throw new InvalidUrlException("Missing or invalid URL parameter(s)", webException);
+                throw new InvalidUrlException(ErrorMessages.InvalidUrl, webException);
             }
         }
     }

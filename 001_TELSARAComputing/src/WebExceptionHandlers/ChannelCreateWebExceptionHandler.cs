@@ -19,7 +19,7 @@ namespace TELSARA.Computing.WebExceptionHandlers
             base.HandleWebException(webException);
             if (_httpStatusCode == HttpStatusCode.Conflict)
             {
-                throw new DuplicateChannelException("The channel is already indexed.", webException);
+                throw new DuplicateChannelException(ErrorMessages.DuplicateChannel, webException);
             }
         }
     }

@@ -14,7 +14,7 @@ namespace TELSARA.Computing.WebExceptionHandlers
 
             if (_httpStatusCode == HttpStatusCode.NotFound)
             {
-                throw new ProvisionerDoesNotExistException("The provisioner could not be found or is being deleted.", webException);
+                throw new ProvisionerDoesNotExistException(ErrorMessages.ProvisionerDoesNotExist, webException);
             }
         }
     }

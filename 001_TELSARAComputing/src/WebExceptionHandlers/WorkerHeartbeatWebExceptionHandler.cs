@@ -14,11 +14,11 @@ namespace TELSARA.Computing.WebExceptionHandlers
 
             if (_httpStatusCode == HttpStatusCode.NotFound)
             {
-                throw new WorkerDoesNotExistException("The worker could not be found or is being deleted.", webException);
+                throw new WorkerDoesNotExistException(ErrorMessages.WorkerDoesNotExist, webException);
             }
             else if (_httpStatusCode == HttpStatusCode.Conflict)
             {
-                throw new WorkerStateConflictException("The worker dispatched to the worker has either been stopped.", webException);
+                throw new WorkerStateConflictException(ErrorMessages.WorkerAlreadyStopped, webException);
             }
         }
     }

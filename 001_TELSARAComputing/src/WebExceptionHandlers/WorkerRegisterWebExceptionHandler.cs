@@ -15,7 +15,7 @@ namespace TELSARA.Computing.WebExceptionHandlers
 
             if (_httpStatusCode == HttpStatusCode.Conflict)
             {
-                throw new DuplicateWorkerException("The worker is already indexed.", webException);
+                throw new DuplicateWorkerException(ErrorMessages.DuplicateWorker, webException);
             }
         }
     }

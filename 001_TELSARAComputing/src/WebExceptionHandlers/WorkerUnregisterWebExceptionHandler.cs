@@ -14,7 +14,7 @@ namespace TELSARA.Computing.WebExceptionHandlers
 
             if (_httpStatusCode == HttpStatusCode.NotFound)
             {
-                throw new WorkerDoesNotExistException("The worker could not be found or is being deleted.", webException);
+                throw new WorkerDoesNotExistException(ErrorMessages.WorkerDoesNotExist, webException);
             }
         }
     }
