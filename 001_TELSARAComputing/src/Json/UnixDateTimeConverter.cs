@@ -24,7 +24,7 @@ namespace TELSARA.Computing.Json
             var ticks = (Int64)reader.Value;
 
             // One millisecond equals 10000 ticks, so 1000 ms gives 10000000 ticks past the epoch.
-            return new DateTime(ticks * 10000 + _initialJavaScriptDateTicks, DateTimeKind.Utc);
+            return new DateTime(ticks * TimeSpan.TicksPerMillisecond + _initialJavaScriptDateTicks, DateTimeKind.Utc);
         }
 
         public override void WriteJson(JsonWriter writer, Object value, JsonSerializer serializer)
@@ -40,7 +40,7 @@ namespace TELSARA.Computing.Json
             dateTime = dateTime.ToUniversalTime();
 
             // Integer division drops any part of the value finer than one millisecond.
-            var ticks = (dateTime.Ticks - _initialJavaScriptDateTicks) / 10000;
+            var ticks = (dateTime.Ticks - _initialJavaScriptDateTicks) / TimeSpan.TicksPerMillisecond;
                         
             writer.WriteValue(ticks);
         }
