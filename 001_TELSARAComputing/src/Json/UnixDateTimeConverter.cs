@@ -21,10 +21,10 @@ namespace TELSARA.Computing.Json
                 throw new Exception(String.Format("Unexpected token parsing date. Expected Integer, got {0}.", reader.TokenType));
             }
 
-            var ticks = (Int64)reader.Value;
+            var milliseconds = (Int64)reader.Value;
 
             // One millisecond equals 10000 ticks, so 1000 ms gives 10000000 ticks past the epoch.
-            return new DateTime(ticks * TimeSpan.TicksPerMillisecond + _initialJavaScriptDateTicks, DateTimeKind.Utc);
+            return new DateTime(milliseconds * TimeSpan.TicksPerMillisecond + _initialJavaScriptDateTicks, DateTimeKind.Utc);
         }
 
         public override void WriteJson(JsonWriter writer, Object value, JsonSerializer serializer)
@@ -40,9 +40,9 @@ namespace TELSARA.Computing.Json
             dateTime = dateTime.ToUniversalTime();
 
             // Integer division drops any part of the value finer than one millisecond.
-            var ticks = (dateTime.Ticks - _initialJavaScriptDateTicks) / TimeSpan.TicksPerMillisecond;
+            var milliseconds = (dateTime.Ticks - _initialJavaScriptDateTicks) / TimeSpan.TicksPerMillisecond;
                         
-            writer.WriteValue(ticks);
+            writer.WriteValue(milliseconds);
         }
     }
 }
