@@ -20,8 +20,7 @@ namespace TELSARA.Provider.Storage
         {           
             var request = new ListContentRequest(userId, serviceId, folderId);
             request.Filter = filter;
-            var response = Execute<ListContentResponse>(request);
-            return response;
+            return Execute<ListContentResponse>(request);
         }
 
         public bool DeleteFile(string userId, string serviceId, string folderId, string fileId)
@@ -31,7 +30,7 @@ namespace TELSARA.Provider.Storage
             var request = new FileDeleteRequest(userId, serviceId, folderId, fileId, true);
             try
             {
-                var response = Execute<FileDeleteResponse>(request);
+                Execute<FileDeleteResponse>(request);
                 return true;
             }
             catch (NotFoundException)
