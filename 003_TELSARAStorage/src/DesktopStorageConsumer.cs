@@ -106,7 +106,7 @@ namespace TELSARA.Storage
 
             // Listing always asks for XML, so the result is read into the XML Response model
             // rather than the JSON models.
-            var response = StorageRestClient.List(Consumer, folderPath.ToString(), accessToken, ResponseFormat.XML);
+            var response = StorageRestClient.List(Consumer, folderPath, accessToken, ResponseFormat.XML);
             return response;
         }
         

@@ -39,7 +39,7 @@ namespace TELSARA.Storage.Requests
             var requestHeaders = base.GetRequestHeaders();
             if (PermanentDeletion)
             {
-                requestHeaders.Add("x-ads-deletemode".ToString(), "purge");
+                requestHeaders.Add("x-ads-deletemode", "purge");
             }
             return requestHeaders;
         }

@@ -40,8 +40,8 @@ namespace TELSARA.Storage.Requests
         {
             var requestHeaders = new ParameterDictionary { 
                 {"x-ads-tracker", this.XAdsTracker},
-                {"x-ads-bypass", (object)this.XAdsBypass},
-                {"x-ads-validate", (object)this.XAdsValidate}
+                {"x-ads-bypass", this.XAdsBypass},
+                {"x-ads-validate", this.XAdsValidate}
             };
 
             return requestHeaders;
