@@ -106,8 +106,7 @@ namespace TELSARA.Storage
 
             // Listing always asks for XML, so the result is read into the XML Response model
             // rather than the JSON models.
-            var response = StorageRestClient.List(Consumer, folderPath, accessToken, ResponseFormat.XML);
-            return response;
+            return StorageRestClient.List(Consumer, folderPath, accessToken, ResponseFormat.XML);
         }
         
         /// <summary>

@@ -27,9 +27,7 @@ namespace TELSARA.Storage.Requests
         /// </summary>
         protected ParameterDictionary CreateDefaultUrlPamaters()
         {
-            var pamaters = new ParameterDictionary { {"format", "json"}};
-
-            return pamaters;
+            return new ParameterDictionary { {"format", "json"}};
         }
 
         /// <summary>
@@ -38,13 +36,11 @@ namespace TELSARA.Storage.Requests
         /// </summary>
         protected ParameterDictionary CreateDefaultRequestHeaders()
         {
-            var requestHeaders = new ParameterDictionary { 
+            return new ParameterDictionary { 
                 {"x-ads-tracker", this.XAdsTracker},
                 {"x-ads-bypass", this.XAdsBypass},
                 {"x-ads-validate", this.XAdsValidate}
             };
-
-            return requestHeaders;
         }
 
         public virtual IDictionary<string, string> GetUrlParameters()
