@@ -100,7 +100,7 @@ namespace TELSARA.Storage
 
             // List maps a null or empty folderId to "@root" itself, unlike the other methods,
             // which pass null on to the URL helper.
-            string filterFolderId = (string.IsNullOrEmpty(folderId)) ? "@root" : folderId;
+            string filterFolderId = (string.IsNullOrEmpty(folderId)) ? RestClientHelper.RootFolderId : folderId;
 
             string folderPath = RestClientHelper.GetStoredItemUrl(StoredItemType.FOLDER, UserId, ServiceId, filterFolderId);
 

@@ -19,7 +19,7 @@ namespace TELSARA.Storage.Utils
 
     public static class RestClientHelper
     {
-        private const string RootFolderId = "@root";
+        internal const string RootFolderId = "@root";
 
         /// <summary>
         /// Path of a folder, of the files of a folder (FILE without a file id) or of one file, in
