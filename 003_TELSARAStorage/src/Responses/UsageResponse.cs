@@ -15,12 +15,12 @@ namespace TELSARA.Storage.Responses
         public UsageResponse(Usage usage)
         {
             // Throws if usage or its Service list is null.
-            var myServiceAsType = usage.Service.ToList().Find(s => s.serviceId == "my");
+            var myService = usage.Service.ToList().Find(s => s.serviceId == "my");
 
-            if (myServiceAsType != null)
+            if (myService != null)
             {
-                CurrentUsage = myServiceAsType.CurrentUsage;
-                Quota = myServiceAsType.Quota;
+                CurrentUsage = myService.CurrentUsage;
+                Quota = myService.Quota;
             }
         }
 
