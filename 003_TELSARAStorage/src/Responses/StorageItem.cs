@@ -20,9 +20,9 @@ namespace TELSARA.Storage.Responses
         /// Builds an item from a parsed XML node; folders keep only the shared fields, so MimeType
         /// stays null and Size stays 0.
         /// </summary>
-        public StorageItem(StoredItem fileElement, bool IsFolder)
+        public StorageItem(StoredItem fileElement, bool isFolder)
         {
-            this.IsFolder = IsFolder;
+            this.IsFolder = isFolder;
             Id = fileElement.id;
             Name = fileElement.name;
             Parent = fileElement.parentId;
@@ -34,7 +34,7 @@ namespace TELSARA.Storage.Responses
             else
                 Attributes = fileElement.Attributes.ToList();
 
-            if (IsFolder)
+            if (isFolder)
             {
                 return;
             }
