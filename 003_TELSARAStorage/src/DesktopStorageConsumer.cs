@@ -100,14 +100,13 @@ namespace TELSARA.Storage
 
             // List maps a null or empty folderId to "@root" itself, unlike the other methods,
             // which pass null on to the URL helper.
-            string filterFolderId = (string.IsNullOrEmpty(folderId)) ? "@root" : folderId;
+            string filterFolderId = (string.IsNullOrEmpty(folderId)) ? RestClientHelper.RootFolderId : folderId;
 
             string folderPath = RestClientHelper.GetStoredItemUrl(StoredItemType.FOLDER, UserId, ServiceId, filterFolderId);
 
             // Listing always asks for XML, so the result is read into the XML Response model
             // rather than the JSON models.
-            var response = StorageRestClient.List(Consumer, folderPath.ToString(), accessToken, ResponseFormat.XML);
-            return response;
+            return StorageRestClient.List(Consumer, folderPath, accessToken, ResponseFormat.XML);
         }
         
         /// <summary>
