@@ -1,21 +1,3 @@
-Namespace Data
-	Public Enum ArcDefinitionType
-		eUnknown = -1
-		eByRadial
-		eByChord
-	End Enum
-End Namespace
-
-Public Enum AngleType
-	''' <summary>
-	''' Numbering starts at 1, so eUnknown equals 4.
-	''' </summary>
-	eCourseAngle = 1
-	eDeflectionAngle
-	eBearing
-	eUnknown
-End Enum
-
 ''' <summary>
 ''' Values are traverse table column positions; renumbering one changes which column code reads or
 ''' writes.
