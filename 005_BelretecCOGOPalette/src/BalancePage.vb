@@ -274,7 +274,7 @@ Partial Class BalancePage
         Dim entryRow As DataGridViewRow = dataGridDataEntry.Rows(nEntryRowIndex)
         Dim value As String = entryRow.Cells(9).Value.ToString()
         Dim dDeltaAngle As Double
-        Dim bValways As Boolean = GetDeltaAngleFromString(value, dDeltaAngle)
+        GetDeltaAngleFromString(value, dDeltaAngle)
         retrieveDeltaAngleFromEntryPage = dDeltaAngle
     End Function
     ''' <summary>

@@ -1161,7 +1161,7 @@ Friend Class DataGridPage
             bInterimPaletteSetHide = False
         End If
         Me.Enabled = True
-        DirectCast(Commands.m_ps, Autodesk.AutoCAD.Windows.Window).Focus()
+        Commands.m_ps.Focus()
     End Sub
     Private Sub AddPolylineButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddPolylineButton.Click
         ' Export is refused while any point is unresolved.

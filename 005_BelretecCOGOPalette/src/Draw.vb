@@ -288,11 +288,10 @@ Public Class Draw
             End If
 
             Dim dDeltaAngle As Double
-            Dim sDeltaAngleType As String = sDeltaAngle
 
             Dim eAngleType As AngleType
             eAngleType = AngleType.eBearing
-            If Not Util.GetAngleFromString(sDeltaAngleType, dDeltaAngle, eAngleType) Then
+            If Not Util.GetAngleFromString(sDeltaAngle, dDeltaAngle, eAngleType) Then
                 Return
             End If
 

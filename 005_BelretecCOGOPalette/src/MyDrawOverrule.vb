@@ -16,7 +16,7 @@ Public Class MyDrawOverrule
             ' A clone is drawn so the stored entity keeps its own color. For anything that is not
             ' MText, TryCast gives Nothing, the next lines throw, and the catch draws the original
             ' unchanged.
-            Using dbText As MText = TryCast(DirectCast(drawable, Autodesk.AutoCAD.Runtime.RXObject).Clone(), MText)
+            Using dbText As MText = TryCast(drawable.Clone(), MText)
                 wd.SubEntityTraits.Color = 7
                 dbText.ColorIndex = 7
                 bRetVal = MyBase.WorldDraw(dbText, wd)

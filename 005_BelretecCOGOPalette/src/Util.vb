@@ -749,8 +749,7 @@ Continuing:
                         If unitZone.ImperialToMetricConversion = ImperialToMetricConversionType.UsSurveyFoot AndAlso uValue = UnitsValue.Feet Then
                             iconvertFactor = 3.2808333333333333
                         End If
-                        Dim R1 As Double = iDouble * iconvertFactor
-                        dblDistance = R1
+                        dblDistance = iDouble * iconvertFactor
                         Return True
                     ElseIf strUnit = "'" Then
                         Dim iconvertFactor As Double = UnitsConverter.GetConversionFactor(Autodesk.AutoCAD.DatabaseServices.UnitsValue.Feet, uValue)
