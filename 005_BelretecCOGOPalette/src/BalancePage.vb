@@ -775,7 +775,7 @@ Partial Class BalancePage
         ExportGraphics.AddBalancedTraverseAsPolyline(TraverseGrid)
     End Sub
     Private Sub AddCogoPointsButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddCogoPointsButton.Click
-        ExportGraphics.AddBalancedGogoPoints(TraverseGrid)
+        ExportGraphics.AddBalancedCogoPoints(TraverseGrid)
     End Sub
 
     ''' <summary>

@@ -1184,7 +1184,7 @@ Friend Class DataGridPage
 
         ' Redraws with relocateCOGO set and no zoom before the points are exported.
         drawTraverse(True, False)
-        ExportGraphics.AddGogoPoints(DataEntryGrid)
+        ExportGraphics.AddCogoPoints(DataEntryGrid)
     End Sub
 
     Private Sub populateSidesWithImportedTraverseData(ByVal rowsData As Microsoft.VisualBasic.Collection)

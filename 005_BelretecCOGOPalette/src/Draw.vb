@@ -199,7 +199,7 @@ Public Class Draw
     Public Shared Sub ProcessArc(ByRef row As DataGridViewRow, _
                                  lastPoint As Point3d, _
                                  dLastAngle As Double, _
-                                 relocateGOGO As Boolean, _
+                                 relocateCOGO As Boolean, _
                                  Optional bCurrent As Boolean = False)
         Dim sRadius As String = UCase(CStr(row.Cells.Item(8).Value))
         If Not IsNumeric(sRadius) Then
@@ -340,7 +340,7 @@ Public Class Draw
         Else
             arc = New Arc(ptCenter, Math.Abs(dRadius), dBeginAngle, dEndAngle)
         End If
-        If (relocateGOGO) Then
+        If (relocateCOGO) Then
             MovePoint(row, ptEnd)
         End If
         row.Cells.Item(10).Value = Util.DistanceToString(arc.Length)
@@ -737,7 +737,7 @@ Public Class Draw
 
     Public Shared Function ArcByChord(dDist As Double, dDir As Double, dRad As Double, lastPoint As Point3d, dDeltaAngle As Double, bFlip As Boolean) As Arc
         Dim ptCenterArc, ptEnd, ptHalfway As Point3d
-        Dim dEndDirection_Lofty, dStartDirection_Lofty As Double
+        Dim dEndDirection, dStartDirection As Double
 
         Dim vector3 As New Vector3d(dDist, 0.0, 0.0)
         vector3 = vector3.RotateBy(dDir, Vector3d.ZAxis)
@@ -760,14 +760,14 @@ Public Class Draw
             ptCenterArc = ptHalfway + vector3
         End If
 
-        dStartDirection_Lofty = Util.PlanarAngleFrom3DPoints(ptCenterArc, lastPoint)
-        dEndDirection_Lofty = Util.PlanarAngleFrom3DPoints(ptCenterArc, ptEnd)
+        dStartDirection = Util.PlanarAngleFrom3DPoints(ptCenterArc, lastPoint)
+        dEndDirection = Util.PlanarAngleFrom3DPoints(ptCenterArc, ptEnd)
         ' Swap exactly when the arc is a major arc (|delta| > pi) or the center is on the
         ' right, but not both. This makes the counterclockwise Arc cover the intended side.
         If (Math.Abs(dDeltaAngle) > Math.PI) <> bArcCenterRight Then
-            Util.swap(dStartDirection_Lofty, dEndDirection_Lofty)
+            Util.swap(dStartDirection, dEndDirection)
         End If
-        Return New Arc(ptCenterArc, dRad, dStartDirection_Lofty, dEndDirection_Lofty)
+        Return New Arc(ptCenterArc, dRad, dStartDirection, dEndDirection)
     End Function
 
     Private Shared Function centerPtOnRigthSide(deltaAngle As Double, flip As Boolean) As Boolean

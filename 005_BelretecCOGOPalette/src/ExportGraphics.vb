@@ -188,7 +188,7 @@ Public Class ExportGraphics
         Return rtPline
     End Function
 
-    Public Shared Sub AddGogoPoints(ByVal grid As DataGridView)
+    Public Shared Sub AddCogoPoints(ByVal grid As DataGridView)
         Dim ptItemList As New List(Of PointItem)()
         For Each row As DataGridViewRow In grid.Rows
             If row.IsNewRow Then
@@ -214,7 +214,7 @@ Public Class ExportGraphics
         End If
     End Sub
 
-    Public Shared Sub AddBalancedGogoPoints(ByVal grid As DataGridView)
+    Public Shared Sub AddBalancedCogoPoints(ByVal grid As DataGridView)
         Dim ptItemList As New List(Of PointItem)()
         For Each row As DataGridViewRow In grid.Rows
             ' Skips the first row and the last two rows of the balanced grid.

@@ -526,12 +526,12 @@ Continuing:
     '''''''-- Returns: true for successful
     '''''''-------------------------------------------------
     Public Shared Function PickDistance(ByRef distance As Double) As Boolean
-        Dim usringPointOptions As New PromptDistanceOptions(vbLf & My.Resources.Resources.AECCCGP_STR_SPECIFY_DISTANCE)
+        Dim userPointOptions As New PromptDistanceOptions(vbLf & My.Resources.Resources.AECCCGP_STR_SPECIFY_DISTANCE)
         ' Only2d makes the rubber-band distance ignore elevation differences.
-        usringPointOptions.Only2d = True
+        userPointOptions.Only2d = True
 
         Dim usrEd As Editor = Application.DocumentManager.MdiActiveDocument.Editor
-        Dim userDis As PromptDoubleResult = usrEd.GetDistance(usringPointOptions)
+        Dim userDis As PromptDoubleResult = usrEd.GetDistance(userPointOptions)
         If userDis.Status = PromptStatus.OK Then
             usrEd.WriteMessage(vbCrLf)
             distance = userDis.Value
@@ -547,9 +547,9 @@ Continuing:
     '''''''-- Returns: true for successful
     '''''''-------------------------------------------------
     Public Shared Function PickAngle(ByRef angle As Double) As Boolean
-        Dim usringAngleOptions As New PromptAngleOptions(vbLf & My.Resources.Resources.AECCCGP_STR_SPECIFY_DIRECTION)
+        Dim userAngleOptions As New PromptAngleOptions(vbLf & My.Resources.Resources.AECCCGP_STR_SPECIFY_DIRECTION)
         Dim usrEd As Editor = Application.DocumentManager.MdiActiveDocument.Editor
-        Dim result As PromptDoubleResult = usrEd.GetAngle(usringAngleOptions)
+        Dim result As PromptDoubleResult = usrEd.GetAngle(userAngleOptions)
         If result.Status = PromptStatus.OK Then
             usrEd.WriteMessage(vbCrLf)
             angle = result.Value
@@ -565,13 +565,13 @@ Continuing:
     '''''''-- Returns: true for successful
     '''''''-------------------------------------------------
     Public Shared Function PickBearingAndDistance(ByVal lastPt As Point3d, ByRef dAng As Double, ByRef dDist As Double) As Boolean
-        Dim usringPointOptions As New PromptPointOptions(vbCrLf & My.Resources.Resources.AECCCGP_STR_PICK_BEARING_DISTANCE)
-        usringPointOptions.BasePoint = lastPt
-        usringPointOptions.UseBasePoint = True
+        Dim userPointOptions As New PromptPointOptions(vbCrLf & My.Resources.Resources.AECCCGP_STR_PICK_BEARING_DISTANCE)
+        userPointOptions.BasePoint = lastPt
+        userPointOptions.UseBasePoint = True
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim usrEd As Editor = doc.Editor
 
-        Dim usrPt As PromptPointResult = usrEd.GetPoint(usringPointOptions)
+        Dim usrPt As PromptPointResult = usrEd.GetPoint(userPointOptions)
         If usrPt.Status <> PromptStatus.OK Then
             Return False
         Else
