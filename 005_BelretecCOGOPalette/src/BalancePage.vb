@@ -475,11 +475,11 @@ Partial Class BalancePage
                 ' distance. The minus sign is dropped only from the distance; eRadius keeps it
                 ' because DrawFigure multiplies radius by delta angle to pick the arc direction.
                 If bRadial Then
-                    Dim radialDelta As String
-                    radialDelta = row.Cells(cTrvIndex.eRadius).Value
-                    Dim str As String = radialDelta
-                    If (radialDelta.StartsWith("-")) Then
-                        str = radialDelta.Substring(1)
+                    Dim sRadius As String
+                    sRadius = row.Cells(cTrvIndex.eRadius).Value
+                    Dim str As String = sRadius
+                    If (sRadius.StartsWith("-")) Then
+                        str = sRadius.Substring(1)
                     End If
                     row.Cells(cTrvIndex.eDistance).Value = str
                     row.Cells(cTrvIndex.eOrgDistance).Value = str
@@ -695,8 +695,8 @@ Partial Class BalancePage
 
         ' A closed figure with n vertices has interior angles summing to (n − 2)π, so 4 angles
         ' should total 2π. g_deltaInterior is that expected sum minus the measured total.
-        Dim votes As Double = (g_nAngles - 2) * Math.PI
-        g_deltaInterior = votes - dTotal
+        Dim dExpectedTotal As Double = (g_nAngles - 2) * Math.PI
+        g_deltaInterior = dExpectedTotal - dTotal
     End Sub
     Private Sub DrawTurnedAngles()
         Dim dDirection As Double

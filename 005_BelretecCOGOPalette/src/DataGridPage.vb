@@ -165,15 +165,15 @@ Friend Class DataGridPage
         ' Column 7 is skipped once per row. The first arrival tabs on and remembers the row; a
         ' second arrival in the same row, for example by Shift+Tab, stays there. Entering column 3
         ' resets this.
-        Static theCurrentCell_2 As Integer = -1
+        Static skippedRadialRow As Integer = -1
         If selectedcell.ColumnIndex = 3 Then
-            theCurrentCell_2 = -1
+            skippedRadialRow = -1
         End If
         If selectedcell.ColumnIndex = 7 Then
-            If selectedcell.RowIndex = theCurrentCell_2 Then
-                theCurrentCell_2 = -1
+            If selectedcell.RowIndex = skippedRadialRow Then
+                skippedRadialRow = -1
             Else
-                theCurrentCell_2 = selectedcell.RowIndex
+                skippedRadialRow = selectedcell.RowIndex
                 SendKeys.Send("{TAB}")
                 Return
             End If
@@ -280,15 +280,15 @@ Friend Class DataGridPage
             ' so that the next paint places it again.
             Static theCurRow As Integer = -1
             Static theCurCoumn As Integer = -1
-            Dim bCurCellNotChange As Boolean = (theCurCoumn = e.ColumnIndex AndAlso theCurRow = e.RowIndex) 'scrolling will trigger local beam
-            Dim vbLocalBeam As Boolean = Not bCurCellNotChange
+            Dim bCurCellNotChange As Boolean = (theCurCoumn = e.ColumnIndex AndAlso theCurRow = e.RowIndex)
+            Dim bCurCellChanged As Boolean = Not bCurCellNotChange
             '标识可以显示聚焦框
-            Dim vbLocalBeam2 As Boolean = (PickableValueType.eNone <> getCellPickableValueType(theCurrentCell.ColumnIndex) AndAlso theCurrentCell.Style.BackColor <> System.Windows.Forms.Control.DefaultBackColor)
+            Dim bShowPicker As Boolean = (PickableValueType.eNone <> getCellPickableValueType(theCurrentCell.ColumnIndex) AndAlso theCurrentCell.Style.BackColor <> System.Windows.Forms.Control.DefaultBackColor)
             ' The button shows only for a pickable column whose cell is not greyed out.
-            If vbLocalBeam2 = False AndAlso PickerButton.Visible Then
+            If bShowPicker = False AndAlso PickerButton.Visible Then
                 PickerButton.Hide()
-            ElseIf vbLocalBeam2 = True Then
-                If (Not PickerButton.Visible OrElse vbLocalBeam) Then
+            ElseIf bShowPicker = True Then
+                If (Not PickerButton.Visible OrElse bCurCellChanged) Then
                     PickerButton.Height = 23
                     PickerButton.Width = 23
                     ' Cell bounds are grid coordinates. They fit the button only because
@@ -1407,12 +1407,12 @@ Friend Class DataGridPage
         If Not [String].IsNullOrEmpty(theValue) AndAlso theValue.Trim <> "" Then Return
 
 
-        Dim theDeltaAngle As String = DirectCast(row.Cells(8).Value, String)
-        If [String].IsNullOrEmpty(theDeltaAngle) Then Return
+        Dim theRadius As String = DirectCast(row.Cells(8).Value, String)
+        If [String].IsNullOrEmpty(theRadius) Then Return
 
-        If Not IsNumeric(theDeltaAngle) Then Return
+        If Not IsNumeric(theRadius) Then Return
 
-        Dim theVal As String = theDeltaAngle.Trim
+        Dim theVal As String = theRadius.Trim
         row.Cells(7).Value = If(theVal.StartsWith("-"), "L90", "R90")
 
     End Sub

@@ -94,8 +94,8 @@ Public Class Draw
             bDrawn = True
         End If
 
-        Dim bForward As Boolean
-        bForward = Util.convertToBoolean(row.Cells(6).Value, False)
+        Dim bReverse As Boolean
+        bReverse = Util.convertToBoolean(row.Cells(6).Value, False)
 
 
         Dim dBrngCrsAngl, dDistance As Double
@@ -130,7 +130,7 @@ Public Class Draw
             End If
             ' When cell 6 is true, the direction is turned half a turn before the leg is
             ' built.
-            If bForward Then
+            If bReverse Then
                 dBrngCrsAngl += Math.PI
             End If
             row.Cells.Item(2).Value = Util.AngleToBearing(dBrngCrsAngl, 3)
@@ -270,12 +270,12 @@ Public Class Draw
             newVec = New Vector3d(YVec, 0.0, 0.0)
             newVec = newVec.RotateBy(dChordAngle, Vector3d.ZAxis)
             newVec = newVec.RotateBy(Math.PI / 2, Vector3d.ZAxis)
-            Dim bArcWidthPt As Boolean
-            bArcWidthPt = Util.convertToBoolean(row.Cells(12).Value, False)
+            Dim bFlip As Boolean
+            bFlip = Util.convertToBoolean(row.Cells(12).Value, False)
             ' When cell 12 is true the center goes to the left of the chord and the
             ' orientation flips to counterclockwise. Otherwise the center is on the right and
             ' the arc runs clockwise.
-            If bArcWidthPt Then
+            If bFlip Then
                 ptCenter = pt + newVec
                 bChangedOrientation = Not bChangedOrientation
             Else
@@ -457,8 +457,8 @@ Public Class Draw
 
             ' 1.9198621771937625 rad is 110 degrees. Lines pointing between 110 and 290
             ' degrees get text turned half a turn so it reads upright.
-            Dim dHalfPiAdjust As Double = 1.9198621771937625
-            If line.Angle > dHalfPiAdjust And line.Angle < Math.PI + dHalfPiAdjust Then
+            Dim dUprightLimit As Double = 1.9198621771937625
+            If line.Angle > dUprightLimit And line.Angle < Math.PI + dUprightLimit Then
                 mtext.Rotation = line.Angle + Math.PI
             Else
                 mtext.Rotation = line.Angle
@@ -630,7 +630,7 @@ Public Class Draw
             Dim ids As New IntegerCollection()
             Dim vector1 As Vector3d
             Dim dimRadius As Double
-            Dim dimLength As Double
+            Dim dTextAngle As Double
             Dim vector3 As New Vector3d(1.0, 0.0, 0.0)
             vector1 = pt1.GetVectorTo(cpt)
 
@@ -643,12 +643,12 @@ Public Class Draw
 
             ' This is a rotation just under half a turn, so the text point ends up near the
             ' incoming leg inside the angle. isCW picks the rotation sense.
-            dimLength = 3.1101767270538954
+            dTextAngle = 3.1101767270538954
             If isCW Then
-                dimLength = -dimLength
+                dTextAngle = -dTextAngle
             End If
 
-            vector1 = vector1.RotateBy(dimLength, Vector3d.ZAxis)
+            vector1 = vector1.RotateBy(dTextAngle, Vector3d.ZAxis)
 
             Dim pt As Point3d
             pt = cpt + vector1

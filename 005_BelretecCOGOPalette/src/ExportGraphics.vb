@@ -58,8 +58,8 @@ Public Class ExportGraphics
                 ' A row's bulge describes the arc that ends at that row's point; createPolyline
                 ' moves it onto the starting vertex.
                 If rowType = "Arc" Then
-                    Dim strDistance As String = row.Cells(8).Value.ToString()
-                    Dim radius As Double = Convert.ToDouble(strDistance)
+                    Dim strRadius As String = row.Cells(8).Value.ToString()
+                    Dim radius As Double = Convert.ToDouble(strRadius)
 
                     Dim theSegment As TraverseSegment = DataGridPage.getSegmentObject(row)
                     If theSegment.ArcType = ArcDefinitionType.eByChord Then
@@ -221,9 +221,9 @@ Public Class ExportGraphics
             If row.Index.Equals(0) OrElse row.Index >= grid.Rows.Count - 2 Then
                 Continue For
             End If
-            Dim pt1 As String = row.Cells(0).Value.ToString()
+            Dim rowType As String = row.Cells(0).Value.ToString()
             ' "Radial In" rows are not added as points.
-            If pt1 = "Radial In" Then
+            If rowType = "Radial In" Then
                 Continue For
             End If
             Dim strPt As String = row.Cells(7).Value.ToString()

@@ -75,8 +75,8 @@ Public Class ImportGraphics
                 Dim arcSeg As CircularArc2d = poly.GetArcSegment2dAt(index)
                 Dim arcRadius = arcSeg.Radius
                 ' The arc's sweep in radians, written in degrees to three places.
-                Dim arcDirection = arcSeg.EndAngle - arcSeg.StartAngle
-                Dim info = Util.RadianAngleToDegreeString(arcDirection, 3)
+                Dim arcSweep = arcSeg.EndAngle - arcSeg.StartAngle
+                Dim info = Util.RadianAngleToDegreeString(arcSweep, 3)
                 Dim startPt = arcSeg.StartPoint
                 Dim endPt = arcSeg.EndPoint
                 Dim centerPt = arcSeg.Center

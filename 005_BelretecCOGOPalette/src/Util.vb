@@ -284,10 +284,10 @@ Continuing:
     ''' indx is the precision passed to the converter. Minutes and seconds are zero-padded, so
     ''' 45d5'3" becomes 45°05'03". Any failure returns "".
     ''' </summary>
-    Public Shared Function RadianAngleToDegreeString(ByVal Decimal_Deg As Double, ByVal indx As Integer) As String
+    Public Shared Function RadianAngleToDegreeString(ByVal dRadians As Double, ByVal indx As Integer) As String
         Try
             Dim sDeg As String
-            sDeg = Converter.AngleToString(Decimal_Deg, AngularUnitFormat.DegreesMinutesSeconds, indx)
+            sDeg = Converter.AngleToString(dRadians, AngularUnitFormat.DegreesMinutesSeconds, indx)
             If String.IsNullOrEmpty(sDeg) Then
                 Return ""
             End If
@@ -421,8 +421,8 @@ Continuing:
             BelretecCOGOPalette.Util.HasUnresolvedPoint = True
             Return False
         End If
-        Dim db As Document = Application.DocumentManager.MdiActiveDocument
-        Using tr As Transaction = db.TransactionManager.StartTransaction()
+        Dim acadDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = acadDoc.TransactionManager.StartTransaction()
             Try
                 Dim pnt As CogoPoint = Nothing
                 For Each ptid As ObjectId In allIds
