@@ -50,7 +50,7 @@ Partial Class BalancePage
     Private g_beginRow As DataGridViewRow
     Private g_closeRow As DataGridViewRow
     Private g_cw As Boolean
-    Private Sub ReportPage_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+    Private Sub BalancePage_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' Rebuilds only on the first paint after Commands.bTraversePageVisible is false; later
         ' repaints do not reread the entry grid.
         If Commands.bTraversePageVisible = False Then

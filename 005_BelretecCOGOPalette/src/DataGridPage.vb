@@ -625,7 +625,7 @@ Friend Class DataGridPage
         paletteSetStopInterimHide()
     End Sub
 
-    Sub mCheckedListBox_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStripRow.ItemClicked
+    Sub ContextMenuStripRow_ItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStripRow.ItemClicked
         Dim theClickedItem As System.Windows.Forms.ToolStripMenuItem = e.ClickedItem
         Dim col As DataGridViewColumn
         For Each col In DataEntryGrid.Columns
