@@ -120,7 +120,7 @@ Partial Class BalancePage
                 pointText = pointToString_raw(pt)
                 row.Cells(cTrvIndex.eXY).Value = pointText
                 row.Cells(cTrvIndex.eOrgXY).Value = pointText
-            ElseIf row.Cells(0).Value.Equals("Totals") Then
+            ElseIf row.Cells(cTrvIndex.eSide).Value.Equals("Totals") Then
                 Exit For
             Else
                 Dim prow As DataGridViewRow = TraverseGrid.Rows(row.Index - 1) 'get the previouse row
@@ -272,7 +272,7 @@ Partial Class BalancePage
         Dim dataGridDataEntry As DataGridView = Commands.m_DataGridPage.DataEntryGrid
         Dim nEntryRowIndex As Integer = CInt(row.Cells(cTrvIndex.eOrgSide).Value())
         Dim entryRow As DataGridViewRow = dataGridDataEntry.Rows(nEntryRowIndex)
-        Dim value As String = entryRow.Cells(9).Value.ToString()
+        Dim value As String = entryRow.Cells(colIndex.eDeltaAngle).Value.ToString()
         Dim dDeltaAngle As Double
         GetDeltaAngleFromString(value, dDeltaAngle)
         retrieveDeltaAngleFromEntryPage = dDeltaAngle
@@ -440,7 +440,7 @@ Partial Class BalancePage
         Dim deltaIndex As Integer = 0
         For iRow As Integer = 0 To r1
             Dim entryRow As DataGridViewRow = entryGrid.Rows(iRow)
-            Dim cellData As String = entryRow.Cells(0).Value
+            Dim cellData As String = entryRow.Cells(colIndex.eSide).Value
 
             If cellData = "Side Shot" Then
                 deltaIndex -= 1
@@ -453,10 +453,10 @@ Partial Class BalancePage
             row.Cells(cTrvIndex.eOrgSide).Value = entryRow.Index
             If iRow = 0 Then
                 row.Cells(cTrvIndex.eSide).Value = cellData
-                row.Cells(cTrvIndex.eControl).Value = entryRow.Cells(5).Value
+                row.Cells(cTrvIndex.eControl).Value = entryRow.Cells(colIndex.eLocation).Value
             Else
-                row.Cells(cTrvIndex.eRadius).Value = entryRow.Cells(8).Value
-                row.Cells(cTrvIndex.eFlip).Value = entryRow.Cells(12).Value
+                row.Cells(cTrvIndex.eRadius).Value = entryRow.Cells(colIndex.eRadius).Value
+                row.Cells(cTrvIndex.eFlip).Value = entryRow.Cells(colIndex.eFlip).Value
                 Dim bRadial As Boolean = False
                 Dim segment As Data.TraverseSegment = Nothing
                 If cellData = "Arc" Then
@@ -491,7 +491,7 @@ Partial Class BalancePage
                     deltaIndex += 1
                     Dim rowOut As DataGridViewRow = TraverseGrid.Rows(newIndex)
                     rowOut.Cells(cTrvIndex.eSide).Value = "Radial Out"
-                    rowOut.Cells(cTrvIndex.eControl).Value = entryRow.Cells(18).Value
+                    rowOut.Cells(cTrvIndex.eControl).Value = entryRow.Cells(colIndex.eControl).Value
                     Dim bearingAngleOut As String = AngleToBearing(segment.RadialOutAngle, 4)
                     rowOut.Cells(cTrvIndex.eDirection).Value = bearingAngleOut
                     rowOut.Cells(cTrvIndex.eOrgDirection).Value = bearingAngleOut
@@ -499,13 +499,13 @@ Partial Class BalancePage
                     rowOut.Cells(cTrvIndex.eOrgDistance).Value = str
                     rowOut.Cells(cTrvIndex.eOrgSide).Value = entryRow.Index
 
-                    rowOut.Cells(cTrvIndex.eRadius).Value = entryRow.Cells(8).Value
+                    rowOut.Cells(cTrvIndex.eRadius).Value = entryRow.Cells(colIndex.eRadius).Value
                 Else
-                    row.Cells(cTrvIndex.eControl).Value = entryRow.Cells(18).Value
-                    row.Cells(cTrvIndex.eDirection).Value = entryRow.Cells(2).Value
-                    row.Cells(cTrvIndex.eDistance).Value = entryRow.Cells(4).Value
-                    row.Cells(cTrvIndex.eOrgDirection).Value = entryRow.Cells(2).Value
-                    row.Cells(cTrvIndex.eOrgDistance).Value = entryRow.Cells(4).Value
+                    row.Cells(cTrvIndex.eControl).Value = entryRow.Cells(colIndex.eControl).Value
+                    row.Cells(cTrvIndex.eDirection).Value = entryRow.Cells(colIndex.eDirection).Value
+                    row.Cells(cTrvIndex.eDistance).Value = entryRow.Cells(colIndex.eLength).Value
+                    row.Cells(cTrvIndex.eOrgDirection).Value = entryRow.Cells(colIndex.eDirection).Value
+                    row.Cells(cTrvIndex.eOrgDistance).Value = entryRow.Cells(colIndex.eLength).Value
                 End If
             End If
 
@@ -632,7 +632,7 @@ Partial Class BalancePage
             Dim rowTraverse As DataGridViewRow = TraverseGrid.Rows(TraverseGrid.CurrentCell.RowIndex)
             Dim index As Integer = Convert.ToInt32(rowTraverse.Cells(cTrvIndex.eOrgSide).Value())
             Dim entryRow As DataGridViewRow = entryGrid.Rows(index)
-            entryRow.Cells(18).Value = rowTraverse.Cells(cTrvIndex.eControl).Value
+            entryRow.Cells(colIndex.eControl).Value = rowTraverse.Cells(cTrvIndex.eControl).Value
         End If
         UpdateFigure()
     End Sub

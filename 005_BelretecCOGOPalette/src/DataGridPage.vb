@@ -31,7 +31,7 @@ Friend Class DataGridPage
     ''' Holds 14 entries, one per grid column 0 to 13. All start True, and only Apply in the column
     ''' menu changes them.
     ''' </summary>
-    Dim columnUserSelectionMap(13) As Boolean
+    Dim columnUserSelectionMap(MAX_VISIBLE_COL) As Boolean
 
     ' current traverse data file name
     Dim strCurrentFile As String = ""
@@ -57,7 +57,7 @@ Friend Class DataGridPage
             ' The handler is attached only if the palette set exists when this page is built.
             AddHandler Commands.m_ps.StateChanged, AddressOf Me.PaletteSet_StateChanged
         End If
-        For i As Integer = 0 To 13
+        For i As Integer = 0 To MAX_VISIBLE_COL
             columnUserSelectionMap(i) = True
         Next
     End Sub
@@ -69,7 +69,7 @@ Friend Class DataGridPage
     Public Function getNonSideShotRowCount() As Integer
         Dim nonSideShotRowCount As Integer = DataEntryGrid.Rows.Count
         For Each row As DataGridViewRow In DataEntryGrid.Rows
-            If "Side Shot".Equals(row.Cells(0).Value) Then
+            If "Side Shot".Equals(row.Cells(colIndex.eSide).Value) Then
                 nonSideShotRowCount -= 1
             End If
         Next
@@ -130,7 +130,7 @@ Friend Class DataGridPage
 
 
         Dim lastRow As DataGridViewRow = DataEntryGrid.Rows.Item(e.RowIndex)
-        Dim sideCell As DataGridViewCell = lastRow.Cells.Item(0)
+        Dim sideCell As DataGridViewCell = lastRow.Cells.Item(colIndex.eSide)
         If sideCell.Value Is Nothing OrElse sideCell.Value.Equals(String.Empty) Then
             sideCell.Value = If(e.RowIndex = 0, "Point", "Line")
         End If
@@ -150,7 +150,7 @@ Friend Class DataGridPage
         Dim selectedcell As DataGridViewCell = DataEntryGrid.CurrentCell
 
         ' Columns 2 and 4 are display-only, so Tab moves past them.
-        If selectedcell.ColumnIndex = 2 Or selectedcell.ColumnIndex = 4 Then
+        If selectedcell.ColumnIndex = colIndex.eDirection Or selectedcell.ColumnIndex = colIndex.eLength Then
             ' on entering distance inside cell, skip it and go next cell
             ' like on new line insert.
             SendKeys.Send("{TAB}")
@@ -166,10 +166,10 @@ Friend Class DataGridPage
         ' second arrival in the same row, for example by Shift+Tab, stays there. Entering column 3
         ' resets this.
         Static skippedRadialRow As Integer = -1
-        If selectedcell.ColumnIndex = 3 Then
+        If selectedcell.ColumnIndex = colIndex.eDistance Then
             skippedRadialRow = -1
         End If
-        If selectedcell.ColumnIndex = 7 Then
+        If selectedcell.ColumnIndex = colIndex.eRadialAngle Then
             If selectedcell.RowIndex = skippedRadialRow Then
                 skippedRadialRow = -1
             Else
@@ -209,11 +209,11 @@ Friend Class DataGridPage
 
         ' Draws two caption bands over the headers: one over columns 1 to 6 and the arc caption
         ' over 7 to 12. Columns 1 and 7 start a band, and hidden columns add no width.
-        For i As Integer = 1 To 13
+        For i As Integer = 1 To MAX_VISIBLE_COL
             Dim rect2 As System.Drawing.Rectangle = DataEntryGrid.GetCellDisplayRectangle(i, -1, True)
 
             'First General cell & direction cell, simply update the rect for coming up cells
-            If i = 1 OrElse i = 7 Then
+            If i = colIndex.eAngle OrElse i = colIndex.eRadialAngle Then
                 rec.Location = rect2.Location
                 rec.Width = rect2.Width
                 ' The band height is fixed at 20 pixels and relies on the upper header half being
@@ -226,7 +226,7 @@ Friend Class DataGridPage
                 End If
             End If
             'draw the rect and line and string inside
-            If i = 6 OrElse i = 12 Then
+            If i = colIndex.eReverse OrElse i = colIndex.eFlip Then
                 ' The one-pixel shift and the clip from (X+1, Y+1) keep the left and top border
                 ' lines undrawn; only the right and bottom edges show.
                 rec.X = rec.X - 1
@@ -242,7 +242,7 @@ Friend Class DataGridPage
                 strFormater.Alignment = StringAlignment.Center
                 strFormater.LineAlignment = StringAlignment.Far
 
-                Dim theColumnName As String = If(6 = i, My.Resources.AECCCGP_STR_HEADER_POINT_LINE_CHORD, My.Resources.AECCCGP_STR_HEADER_ARC)
+                Dim theColumnName As String = If(colIndex.eReverse = i, My.Resources.AECCCGP_STR_HEADER_POINT_LINE_CHORD, My.Resources.AECCCGP_STR_HEADER_ARC)
                 Dim font = DataEntryGrid.ColumnHeadersDefaultCellStyle.Font
                 Dim theBrush = New SolidBrush(DataEntryGrid.ColumnHeadersDefaultCellStyle.ForeColor)
                 e.Graphics.DrawString(theColumnName, font, theBrush, rec, strFormater)
@@ -329,7 +329,7 @@ Friend Class DataGridPage
         ' holds its resolved end point as text, and the pick starts there. An empty cell means that
         ' row is unresolved.
         Dim aboveRow As DataGridViewRow = getLastNonSideShotRow(currentRow.Index)
-        Dim ptObj As Object = aboveRow.Cells.Item(15).Value
+        Dim ptObj As Object = aboveRow.Cells.Item(colIndex.eLastPoint).Value
         If ptObj Is Nothing Then ' no above row 3d point resolved
             MessageBox.Show(My.Resources.AECCCGP_MSG_ABOVE_ROW_NOT_COMPLETE,
                            My.Resources.AECCCGP_STR_COGO_EDITOR, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -342,11 +342,11 @@ Friend Class DataGridPage
         Dim theDrawDirInRadian, theDist As Double
         If Util.PickBearingAndDistance(aboveRowPt.Value, theDrawDirInRadian, theDist) Then
             DataEntryGrid.EndEdit()
-            currentRow.Cells.Item(1).Value = Util.AngleToBearing(theDrawDirInRadian, 3)
-            currentRow.Cells.Item(3).Value = Util.DistanceToString(theDist)
+            currentRow.Cells.Item(colIndex.eAngle).Value = Util.AngleToBearing(theDrawDirInRadian, 3)
+            currentRow.Cells.Item(colIndex.eDistance).Value = Util.DistanceToString(theDist)
             ' Moving to the distance cell and tabbing out makes validation and the redraw run as
             ' they do for typed input.
-            DataEntryGrid.CurrentCell = currentRow.Cells.Item(3)
+            DataEntryGrid.CurrentCell = currentRow.Cells.Item(colIndex.eDistance)
             DataEntryGrid.RefreshEdit()
             DataEntryGrid.NotifyCurrentCellDirty(True)
             SendKeys.Send("{TAB}")
@@ -502,22 +502,22 @@ Friend Class DataGridPage
             ' other. Entering an arc value (column 7, 9 or 10) clears the chord pair, and that
             ' also disables flip.
             Select Case e.ColumnIndex
-                Case 1, 3
-                    DataEntryGrid.CurrentRow.Cells(5).Value = Nothing
+                Case colIndex.eAngle, colIndex.eDistance
+                    DataEntryGrid.CurrentRow.Cells(colIndex.eLocation).Value = Nothing
                     enableArcFlip(DataEntryGrid.CurrentRow)
-                Case 5
+                Case colIndex.eLocation
                     clearAngleDistance(DataEntryGrid.CurrentRow)
-                Case 7
+                Case colIndex.eRadialAngle
                     clearAngleDistance(DataEntryGrid.CurrentRow)
                     enableArcFlip(DataEntryGrid.CurrentRow)
-                Case 9
+                Case colIndex.eDeltaAngle
                     Dim rad As Double
                     Util.GetDeltaAngleFromString(theNewVal, rad)
                     DataEntryGrid.CurrentCell.Value = Util.RadianDeltaAngleToDegreeString(rad, 3)
                     clearAngleDistance(DataEntryGrid.CurrentRow)
                     enableArcFlip(DataEntryGrid.CurrentRow)
                     autoFillInRadialAngle(DataEntryGrid.CurrentRow)
-                Case 10
+                Case colIndex.eArcLength
                     clearAngleDistance(DataEntryGrid.CurrentRow)
                     enableArcFlip(DataEntryGrid.CurrentRow)
                     RecomputeArc(DataEntryGrid.CurrentRow)
@@ -539,7 +539,7 @@ Friend Class DataGridPage
 
         ' Checkbox columns commit at once so the redraw follows the click. A greyed checkbox has
         ' its edit cancelled.
-        If theCurCell.ColumnIndex = 6 OrElse theCurCell.ColumnIndex = 12 Then
+        If theCurCell.ColumnIndex = colIndex.eReverse OrElse theCurCell.ColumnIndex = colIndex.eFlip Then
             If theCurCell.Style.BackColor = System.Windows.Forms.Control.DefaultBackColor Then
                 DataEntryGrid.CancelEdit()
             Else
@@ -551,7 +551,7 @@ Friend Class DataGridPage
 
         ' A type change commits at once so that enableRowCells applies the new type's editable
         ' columns before the redraw.
-        If theCurCell.ColumnIndex = 0 Then
+        If theCurCell.ColumnIndex = colIndex.eSide Then
             DataEntryGrid.CommitEdit(DataGridViewDataErrorContexts.Commit) 'won't fire 'DataEntryGrid_CellValueChanged event without this
 
             enableRowCells(theCurCell.OwningRow)
@@ -576,7 +576,7 @@ Friend Class DataGridPage
         ' The 14 characters map to grid columns 0 to 13, and "1" means editable. A "Point" row can
         ' edit only side and location. An "Arc" row can edit side, direction, distance and columns
         ' 7 to 12. Every other type can edit side, direction, distance, location and reverse.
-        Select Case CStr(row.Cells.Item(0).Value)
+        Select Case CStr(row.Cells.Item(colIndex.eSide).Value)
             Case "Point"
                 code = "10000100000000"
             Case "Arc"
@@ -586,7 +586,7 @@ Friend Class DataGridPage
         End Select
 
         Dim auth As Boolean
-        For i As Integer = 0 To 13
+        For i As Integer = 0 To MAX_VISIBLE_COL
             auth = (code.Chars(i) = "1"c)
             row.Cells(i).ReadOnly = Not auth
             ' The default control colour marks a disabled cell. CellEnter, CellPainting and
@@ -596,7 +596,7 @@ Friend Class DataGridPage
         Next
 
         ' Row 0 is always the start point, so its type cannot be changed.
-        row.Cells(0).ReadOnly = (row.Index = 0)
+        row.Cells(colIndex.eSide).ReadOnly = (row.Index = 0)
         ' This runs after the loop, so the flip column follows the chord rule in enableArcFlip
         ' rather than the code string.
         enableArcFlip(row)
@@ -608,18 +608,18 @@ Friend Class DataGridPage
         Dim currentRow As DataGridViewRow = getSingleSeletedRow()
         If currentRow Is Nothing OrElse currentRow.Index = 0 Then Return
         Dim aboveRow As DataGridViewRow = getLastNonSideShotRow(currentRow.Index)
-        Dim abovePt As Point3d? = Util.StringToPoint(CStr(aboveRow.Cells(15).Value))
+        Dim abovePt As Point3d? = Util.StringToPoint(CStr(aboveRow.Cells(colIndex.eLastPoint).Value))
         If abovePt Is Nothing Then
             MessageBox.Show(My.Resources.AECCCGP_MSG_ABOVE_ROW_NOT_COMPLETE,
                            My.Resources.AECCCGP_STR_COGO_EDITOR, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return
         End If
-        Dim input As New DataRow With {.lastPoint = abovePt.Value, .lastAngle = Val(aboveRow.Cells(16).Value)}
+        Dim input As New DataRow With {.lastPoint = abovePt.Value, .lastAngle = Val(aboveRow.Cells(colIndex.eLastAngle).Value)}
         paletteSetInterimHide()
         If CommandLine.InputLine(input) AndAlso CommandLine.g_lastSide = Side.eLeft Then
-            currentRow.Cells(1).Value = input.sAngleString
-            currentRow.Cells(3).Value = input.sDistanceString
-            currentRow.Cells(5).Value = Nothing
+            currentRow.Cells(colIndex.eAngle).Value = input.sAngleString
+            currentRow.Cells(colIndex.eDistance).Value = input.sDistanceString
+            currentRow.Cells(colIndex.eLocation).Value = Nothing
             drawTraverse(True, True)
         End If
         paletteSetStopInterimHide()
@@ -639,7 +639,7 @@ Friend Class DataGridPage
     Private Sub RecomputeArc(ByVal row As DataGridViewRow)
         '// get distance
         Dim theChordDist As Double = -1
-        Dim theChordDistStr As String = DirectCast(row.Cells(3).Value, String)
+        Dim theChordDistStr As String = DirectCast(row.Cells(colIndex.eDistance).Value, String)
         If Not [String].IsNullOrEmpty(theChordDistStr) Then Util.GetDistance(theChordDistStr, theChordDist)
 
         '// check arc length and radius
@@ -647,8 +647,8 @@ Friend Class DataGridPage
         Try
             ' Empty cells convert to 0. Non-numeric text throws, and the recompute ends without
             ' any change.
-            theArcLen = Convert.ToDouble(row.Cells(10).Value)
-            theRadius = Convert.ToDouble(row.Cells(8).Value)
+            theArcLen = Convert.ToDouble(row.Cells(colIndex.eArcLength).Value)
+            theRadius = Convert.ToDouble(row.Cells(colIndex.eRadius).Value)
         Catch
             Return 'data not numeric
         End Try
@@ -657,7 +657,7 @@ Friend Class DataGridPage
         Dim theSubAngle, theDelAngle As Double
         ' Column 9 is read from the current row, not from row, so callers must pass the current
         ' row.
-        Dim theSubAngleStr As String = DirectCast(DataEntryGrid.CurrentRow.Cells(9).Value, String)
+        Dim theSubAngleStr As String = DirectCast(DataEntryGrid.CurrentRow.Cells(colIndex.eDeltaAngle).Value, String)
         Dim theAngleType As AngleType = AngleType.eBearing
         Util.GetAngleFromString(theSubAngleStr, theSubAngle, theAngleType)
         ' Both branches ask the same question. A chord distance changes only how the "No" answer
@@ -669,37 +669,37 @@ Friend Class DataGridPage
                 ' Holding the radius, Δ = arc length / |radius| in radians (a left arc's radius is
                 ' negative). For example, 50 / 100 gives 0.5 rad, about 28.648°.
                 theDelAngle = theArcLen / Math.Abs(theRadius)
-                row.Cells(9).Value = Util.RadianAngleToDegreeString(theDelAngle, 3)
-                Util.FormatCell(row.Cells(9), True, False)
-                Util.FormatCell(row.Cells(8), False, False)
-                Util.FormatCell(row.Cells(10), False, False)
+                row.Cells(colIndex.eDeltaAngle).Value = Util.RadianAngleToDegreeString(theDelAngle, 3)
+                Util.FormatCell(row.Cells(colIndex.eDeltaAngle), True, False)
+                Util.FormatCell(row.Cells(colIndex.eRadius), False, False)
+                Util.FormatCell(row.Cells(colIndex.eArcLength), False, False)
             Else
                 ' Holding the angle, the chord is radius × √(2 − 2cos Δ), so the radius is the chord
                 ' divided by it. At Δ = 60° the factor is 1, so the radius equals the chord.
                 theArcLen = theChordDist / Math.Sqrt(2.0 - 2 * Math.Cos(theSubAngle))
-                row.Cells(8).Value = Util.DistanceToString(theArcLen)
-                Util.FormatCell(row.Cells(8), True, False)
-                Util.FormatCell(row.Cells(9), False, False)
-                Util.FormatCell(row.Cells(10), False, False)
+                row.Cells(colIndex.eRadius).Value = Util.DistanceToString(theArcLen)
+                Util.FormatCell(row.Cells(colIndex.eRadius), True, False)
+                Util.FormatCell(row.Cells(colIndex.eDeltaAngle), False, False)
+                Util.FormatCell(row.Cells(colIndex.eArcLength), False, False)
             End If
         Else
             If MessageBox.Show(My.Resources.AECCCGP_STR_HOLD_RADIUS_OR_ANGLE,
                  My.Resources.AECCCGP_STR_CAPTION_HOLD_RADIUS,
              MessageBoxButtons.YesNo) = System.Windows.Forms.DialogResult.Yes Then
                 theDelAngle = theArcLen / Math.Abs(theRadius)
-                row.Cells(9).Value = Util.RadianAngleToDegreeString(theDelAngle, 3)
-                Util.FormatCell(row.Cells(9), True, False)
-                Util.FormatCell(row.Cells(8), False, False)
-                Util.FormatCell(row.Cells(10), False, False)
+                row.Cells(colIndex.eDeltaAngle).Value = Util.RadianAngleToDegreeString(theDelAngle, 3)
+                Util.FormatCell(row.Cells(colIndex.eDeltaAngle), True, False)
+                Util.FormatCell(row.Cells(colIndex.eRadius), False, False)
+                Util.FormatCell(row.Cells(colIndex.eArcLength), False, False)
             Else
                 ' Holding the angle, radius = arc length / Δ, on the side the typed radius gives (a
                 ' left arc's radius stays negative). For example, 50 / 0.5 rad gives 100.
                 ' A zero Δ yields Infinity or NaN as a Double, not an exception.
                 theRadius = If(theRadius < 0, -theArcLen, theArcLen) / theSubAngle
-                row.Cells(8).Value = Util.DistanceToString(theRadius)
-                Util.FormatCell(row.Cells(8), True, False)
-                Util.FormatCell(row.Cells(9), False, False)
-                Util.FormatCell(row.Cells(10), False, False)
+                row.Cells(colIndex.eRadius).Value = Util.DistanceToString(theRadius)
+                Util.FormatCell(row.Cells(colIndex.eRadius), True, False)
+                Util.FormatCell(row.Cells(colIndex.eDeltaAngle), False, False)
+                Util.FormatCell(row.Cells(colIndex.eArcLength), False, False)
             End If
         End If
     End Sub
@@ -836,7 +836,7 @@ Friend Class DataGridPage
     End Sub
     Private Sub writeRow(ByVal sw As StreamWriter, ByVal row As DataGridViewRow)
 
-        Dim sideType As String = DirectCast(row.Cells(0).Value, String)
+        Dim sideType As String = DirectCast(row.Cells(colIndex.eSide).Value, String)
         sw.Write(sideType)
 
         Dim colIdx As colIndex
@@ -974,11 +974,11 @@ Friend Class DataGridPage
         ' Columns 1, 7 and 9 take angles, 3, 8 and 10 take distances, and 5 and 11 take points.
         ' The picker button appears only for these.
         Select Case col
-            Case 1, 7, 9
+            Case colIndex.eAngle, colIndex.eRadialAngle, colIndex.eDeltaAngle
                 Return PickableValueType.eAngle
-            Case 3, 8, 10
+            Case colIndex.eDistance, colIndex.eRadius, colIndex.eArcLength
                 Return PickableValueType.eDistance
-            Case 5, 11
+            Case colIndex.eLocation, colIndex.eCenter
                 Return PickableValueType.ePoint
             Case Else
                 Return PickableValueType.eNone
@@ -1019,7 +1019,7 @@ Friend Class DataGridPage
         If bResult Then
             ' A delta angle (column 9) is stored as degrees; the other angle columns are stored as
             ' a bearing.
-            If cell.ColumnIndex = 9 Then
+            If cell.ColumnIndex = colIndex.eDeltaAngle Then
                 cell.Value = Util.RadianAngleToDegreeString(theAngleInRadian, 3)
             Else
                 cell.Value = Util.AngleToBearing(theAngleInRadian, 4)
@@ -1103,15 +1103,15 @@ Friend Class DataGridPage
     End Sub
 
     Private Sub setPointSide(ByVal row As DataGridViewRow, ByVal pt As Point2d)
-        row.Cells(0).Value = "Point"
-        row.Cells(5).Value = Util.pointToString_formatted(pt)
+        row.Cells(colIndex.eSide).Value = "Point"
+        row.Cells(colIndex.eLocation).Value = Util.pointToString_formatted(pt)
     End Sub
 
     Private Sub fixLastSideType()
         Dim lastIdx As Integer = DataEntryGrid.Rows.Count - 1
         Dim r As DataGridViewRow = DataEntryGrid.Rows.Item(lastIdx)
         ' The grid must have at least one row; otherwise lastIdx is -1.
-        r.Cells(0).Value = If(lastIdx = 0, "Point", "Line")
+        r.Cells(colIndex.eSide).Value = If(lastIdx = 0, "Point", "Line")
         enableRowCells(r)
     End Sub
 
@@ -1120,7 +1120,7 @@ Friend Class DataGridPage
             Dim row As DataGridViewRow = DataEntryGrid.Rows.Item(i)
             ' Returns Nothing for row 0 and for rows with only side shots above them. An empty side
             ' cell counts as a leg.
-            If "Side Shot".Equals(row.Cells.Item(0).Value) Then
+            If "Side Shot".Equals(row.Cells.Item(colIndex.eSide).Value) Then
                 Continue For
             End If
             Return row
@@ -1196,13 +1196,13 @@ Friend Class DataGridPage
             ' Rows.Add places the row before the new-row entry, so the added row is at Count - 2.
             ' Record indices 0 to 4 and 6 fill columns 0, 1, 3, 7, 8 and 9; index 5 is not used.
             With DataEntryGrid.Rows(DataEntryGrid.Rows.Count - 2)
-                .Cells(0).Value = cellsData(0)
-                .Cells(1).Value = cellsData(1)
-                .Cells(3).Value = cellsData(2)
-                .Cells(7).Value = cellsData(3)
-                .Cells(8).Value = cellsData(4)
-                .Cells(12).Value = False
-                .Cells(9).Value = cellsData(6)
+                .Cells(colIndex.eSide).Value = cellsData(0)
+                .Cells(colIndex.eAngle).Value = cellsData(1)
+                .Cells(colIndex.eDistance).Value = cellsData(2)
+                .Cells(colIndex.eRadialAngle).Value = cellsData(3)
+                .Cells(colIndex.eRadius).Value = cellsData(4)
+                .Cells(colIndex.eFlip).Value = False
+                .Cells(colIndex.eDeltaAngle).Value = cellsData(6)
             End With
             ' The row was enabled as a Line when added; its imported type decides its cells.
             enableRowCells(DataEntryGrid.Rows(DataEntryGrid.Rows.Count - 2))
@@ -1236,12 +1236,12 @@ Friend Class DataGridPage
     Private Sub cleanDerivedCogoPoint(ByVal row As DataGridViewRow)
         ' Removal needs text in column 13 and a numeric id in column 14. Otherwise nothing is
         ' removed from the drawing.
-        Dim cogoPtHandleString As String = DirectCast(row.Cells(13).Value, String)
+        Dim cogoPtHandleString As String = DirectCast(row.Cells(colIndex.ePoint).Value, String)
         If [String].IsNullOrEmpty(cogoPtHandleString) Then
             Return
         End If
 
-        Dim cogoPtIdString As String = DirectCast(row.Cells(14).Value, String)
+        Dim cogoPtIdString As String = DirectCast(row.Cells(colIndex.eHandle).Value, String)
         If [String].IsNullOrEmpty(cogoPtIdString) Then
             Return
         End If
@@ -1256,19 +1256,19 @@ Friend Class DataGridPage
     End Sub
 
     Private Shared Function arcRowWithChordAngleAndDistance(ByVal row As DataGridViewRow) As Boolean
-        If Not "Arc".Equals(row.Cells(0).Value) Then
+        If Not "Arc".Equals(row.Cells(colIndex.eSide).Value) Then
             Return False
         End If
-        Dim sideAngle As String = DirectCast(row.Cells(1).Value, String)
-        Dim distance As String = DirectCast(row.Cells(3).Value, String)
+        Dim sideAngle As String = DirectCast(row.Cells(colIndex.eAngle).Value, String)
+        Dim distance As String = DirectCast(row.Cells(colIndex.eDistance).Value, String)
         If [String].IsNullOrEmpty(sideAngle) OrElse [String].IsNullOrEmpty(distance) Then
             Return False
         End If
         Return True
     End Function
     Private Shared Sub clearAngleDistance(ByVal row As DataGridViewRow)
-        row.Cells(1).Value = Nothing
-        row.Cells(3).Value = Nothing
+        row.Cells(colIndex.eAngle).Value = Nothing
+        row.Cells(colIndex.eDistance).Value = Nothing
 
     End Sub
     Private Sub enableArcFlip(ByVal row As DataGridViewRow)
@@ -1279,7 +1279,7 @@ Friend Class DataGridPage
         ' Flip is editable only on an Arc row that has both a chord direction (column 1) and a
         ' chord distance (column 3). Clearing either one disables it again.
         Dim auth As Boolean = arcRowWithChordAngleAndDistance(row)
-        Dim cell As DataGridViewCell = row.Cells.Item(12)
+        Dim cell As DataGridViewCell = row.Cells.Item(colIndex.eFlip)
         cell.ReadOnly = Not auth
         cell.Style.BackColor = If(auth, backColor1, backColor2)
 
@@ -1303,7 +1303,7 @@ Friend Class DataGridPage
             ' Stops at the new-row entry. Rows without a parsable end point in column 15 are left
             ' out.
             If row.IsNewRow Then Exit For
-            Dim pointObject As Object = row.Cells(15).Value
+            Dim pointObject As Object = row.Cells(colIndex.eLastPoint).Value
             If pointObject Is Nothing Then Continue For
             Dim p As Point3d? = Util.StringToPoint(pointObject.ToString)
             If Not p Is Nothing Then
@@ -1368,7 +1368,7 @@ Friend Class DataGridPage
           ShowColumnCheckItem_Flip,
            ShowColumnCheckItem_CogoPoint}
 
-        For i As Integer = 0 To 13
+        For i As Integer = 0 To MAX_VISIBLE_COL
             If toRetrieve Then
                 columnUserSelectionMap(i) = menuItemsArray(i).Checked
             Else
@@ -1377,7 +1377,7 @@ Friend Class DataGridPage
         Next
     End Sub
     Private Sub updateColumnShow()
-        For i As Integer = 0 To 13
+        For i As Integer = 0 To MAX_VISIBLE_COL
             DataEntryGrid.Columns(i).Visible = columnUserSelectionMap(i)
         Next
     End Sub
@@ -1385,7 +1385,7 @@ Friend Class DataGridPage
     Public Shared Function getSegmentObject(ByVal row As DataGridViewRow) As Data.TraverseSegment
         ' Column 19 holds the row's TraverseSegment, created on first use. Later calls return the
         ' same object.
-        Dim tagObjectCell As DataGridViewCell = row.Cells(19)
+        Dim tagObjectCell As DataGridViewCell = row.Cells(colIndex.eObject)
         Dim segObj As Data.TraverseSegment = Nothing
         If tagObjectCell.Value Is Nothing Then
             segObj = New Data.TraverseSegment
@@ -1403,17 +1403,17 @@ Friend Class DataGridPage
 
         ' Fills column 7 only when it is blank and column 8 holds a number. A leading minus gives
         ' "L90", otherwise "R90": "-50" gives "L90" and "50" gives "R90".
-        Dim theValue As String = DirectCast(row.Cells(7).Value, String)
+        Dim theValue As String = DirectCast(row.Cells(colIndex.eRadialAngle).Value, String)
         If Not [String].IsNullOrEmpty(theValue) AndAlso theValue.Trim <> "" Then Return
 
 
-        Dim theRadius As String = DirectCast(row.Cells(8).Value, String)
+        Dim theRadius As String = DirectCast(row.Cells(colIndex.eRadius).Value, String)
         If [String].IsNullOrEmpty(theRadius) Then Return
 
         If Not IsNumeric(theRadius) Then Return
 
         Dim theVal As String = theRadius.Trim
-        row.Cells(7).Value = If(theVal.StartsWith("-"), "L90", "R90")
+        row.Cells(colIndex.eRadialAngle).Value = If(theVal.StartsWith("-"), "L90", "R90")
 
     End Sub
 

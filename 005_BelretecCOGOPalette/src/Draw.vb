@@ -46,10 +46,10 @@ Public Class Draw
         lastAngle = 0.0
         If Not lastRow Is Nothing Then
             Try
-                sArray = Split(CStr(lastRow.Cells.Item(15).Value), ",")
+                sArray = Split(CStr(lastRow.Cells.Item(colIndex.eLastPoint).Value), ",")
                 If sArray.Length = 2 Then
                     lastPoint = New Point3d(CDbl(sArray(0)), CDbl(sArray(1)), 0.0#)
-                    lastAngle = CDbl(lastRow.Cells.Item(16).Value)
+                    lastAngle = CDbl(lastRow.Cells.Item(colIndex.eLastAngle).Value)
                 Else
                     lastPoint = Commands.g_traverse.POB
                 End If
@@ -59,7 +59,7 @@ Public Class Draw
         End If
 
         Try
-            Dim sName As String = CStr(row.Cells.Item(0).Value)
+            Dim sName As String = CStr(row.Cells.Item(colIndex.eSide).Value)
             If sName = "Arc" Then
                 ProcessArc(row, lastPoint, lastAngle, relocateCOGO, bCurrent)
             Else
@@ -81,21 +81,21 @@ Public Class Draw
                                   Optional bCurrent As Boolean = False)
         Dim sBearing As String
         Dim sDistance As String
-        sBearing = Trim(UCase(CStr(row.Cells.Item(1).Value)))
-        sDistance = UCase(CStr(row.Cells.Item(3).Value))
+        sBearing = Trim(UCase(CStr(row.Cells.Item(colIndex.eAngle).Value)))
+        sDistance = UCase(CStr(row.Cells.Item(colIndex.eDistance).Value))
 
         Dim bDrawn As Boolean
         bDrawn = False
         Dim pname As String
         With row
-            pname = CStr(.Cells(0).Value)
+            pname = CStr(.Cells(colIndex.eSide).Value)
         End With
         If pname = "Line" OrElse pname = "Side Shot" Then
             bDrawn = True
         End If
 
         Dim bReverse As Boolean
-        bReverse = Util.convertToBoolean(row.Cells(6).Value, False)
+        bReverse = Util.convertToBoolean(row.Cells(colIndex.eReverse).Value, False)
 
 
         Dim dBrngCrsAngl, dDistance As Double
@@ -119,7 +119,7 @@ Public Class Draw
 
         If dDistance <> 0.0# AndAlso Not Double.IsNaN(dBrngCrsAngl) Then
 
-            row.Cells.Item(4).Value = Util.DistanceToString(dDistance)
+            row.Cells.Item(colIndex.eLength).Value = Util.DistanceToString(dDistance)
             ' A course angle is measured from the back direction of the previous leg: last +
             ' pi - angle. With last 0 (east) and 90 degrees this gives pi/2. A deflection is
             ' added to the previous direction. A bearing is used as is.
@@ -133,7 +133,7 @@ Public Class Draw
             If bReverse Then
                 dBrngCrsAngl += Math.PI
             End If
-            row.Cells.Item(2).Value = Util.AngleToBearing(dBrngCrsAngl, 3)
+            row.Cells.Item(colIndex.eDirection).Value = Util.AngleToBearing(dBrngCrsAngl, 3)
             ' Directions are counterclockwise from the X axis. Distance 100 at pi/2 gives an
             ' end point 100 units in +Y from lastPoint.
             Dim vec As New Vector3d(dDistance, 0.0#, 0.0#)
@@ -163,19 +163,19 @@ Public Class Draw
             End If
             ' Cells 15 and 16 are read by the next row's DrawRow as its start point and
             ' previous direction, so rows must be processed in grid order.
-            row.Cells.Item(15).Value = Util.pointToString_raw(pt1)
-            row.Cells.Item(16).Value = dBrngCrsAngl.ToString
+            row.Cells.Item(colIndex.eLastPoint).Value = Util.pointToString_raw(pt1)
+            row.Cells.Item(colIndex.eLastAngle).Value = dBrngCrsAngl.ToString
             If dLastAngle < 0.0# Then
                 dLastAngle = dLastAngle + 2 * Math.PI
             End If
             ' Cell 17 gets the dimension's measurement, or 0 when DrawAngle drew nothing.
-            row.Cells.Item(17).Value = dInteriorAngle
+            row.Cells.Item(colIndex.eTurnedAngle).Value = dInteriorAngle
         Else
             Dim sLocation As String
             Dim pt1 As New Point3d
-            sLocation = CStr(row.Cells.Item(5).Value)
+            sLocation = CStr(row.Cells.Item(colIndex.eLocation).Value)
             If Util.GetLocation(sLocation, pt1) Then
-                row.Cells.Item(15).Value = Util.pointToString_raw(pt1)
+                row.Cells.Item(colIndex.eLastPoint).Value = Util.pointToString_raw(pt1)
                 ' The first grid row has no previous leg, so only its point is stored and its
                 ' direction set to 0.
                 If row.Index > 0 Then
@@ -185,11 +185,11 @@ Public Class Draw
 
                     Util.GetDirectionAndLength2d(lastPoint, pt1, angle, dist)
 
-                    row.Cells.Item(4).Value = Util.DistanceToString(dist)
-                    row.Cells.Item(2).Value = Util.AngleToBearing(angle, 3)
-                    row.Cells.Item(16).Value = angle
+                    row.Cells.Item(colIndex.eLength).Value = Util.DistanceToString(dist)
+                    row.Cells.Item(colIndex.eDirection).Value = Util.AngleToBearing(angle, 3)
+                    row.Cells.Item(colIndex.eLastAngle).Value = angle
                 Else
-                    row.Cells.Item(16).Value = 0
+                    row.Cells.Item(colIndex.eLastAngle).Value = 0
                 End If
                 lastPoint = pt1
             End If
@@ -201,17 +201,17 @@ Public Class Draw
                                  dLastAngle As Double, _
                                  relocateCOGO As Boolean, _
                                  Optional bCurrent As Boolean = False)
-        Dim sRadius As String = UCase(CStr(row.Cells.Item(8).Value))
+        Dim sRadius As String = UCase(CStr(row.Cells.Item(colIndex.eRadius).Value))
         If Not IsNumeric(sRadius) Then
             Return
         End If
 
 
         Dim sDistance As String
-        sDistance = UCase(CStr(row.Cells.Item(3).Value))
+        sDistance = UCase(CStr(row.Cells.Item(colIndex.eDistance).Value))
 
         Dim sDeltaAngle As String
-        sDeltaAngle = UCase(CStr(row.Cells.Item(9).Value))
+        sDeltaAngle = UCase(CStr(row.Cells.Item(colIndex.eDeltaAngle).Value))
 
         Dim eArcType As BelretecCOGOPalette.Data.ArcDefinitionType
         ' A numeric chord length in cell 3 takes precedence over a delta angle in cell 9. With
@@ -247,15 +247,15 @@ Public Class Draw
                 Return
             End If
 
-            Dim sChordBearing As String = UCase(CStr(row.Cells.Item(1).Value))
+            Dim sChordBearing As String = UCase(CStr(row.Cells.Item(colIndex.eAngle).Value))
             Dim dChordAngle As Double = getDirectionFromString(sChordBearing, dLastAngle)
 
             If Double.IsNaN(dChordAngle) Then
                 Return
             End If
 
-            row.Cells.Item(2).Value = Util.AngleToBearing(dChordAngle, 3)
-            row.Cells.Item(4).Value = Util.DistanceToString(dChordLength)
+            row.Cells.Item(colIndex.eDirection).Value = Util.AngleToBearing(dChordAngle, 3)
+            row.Cells.Item(colIndex.eLength).Value = Util.DistanceToString(dChordLength)
             Dim newVec = New Vector3d(dChordLength, 0.0, 0.0)
             newVec = newVec.RotateBy(dChordAngle, Vector3d.ZAxis)
             ptEnd = lastPoint + newVec
@@ -271,7 +271,7 @@ Public Class Draw
             newVec = newVec.RotateBy(dChordAngle, Vector3d.ZAxis)
             newVec = newVec.RotateBy(Math.PI / 2, Vector3d.ZAxis)
             Dim bFlip As Boolean
-            bFlip = Util.convertToBoolean(row.Cells(12).Value, False)
+            bFlip = Util.convertToBoolean(row.Cells(colIndex.eFlip).Value, False)
             ' When cell 12 is true the center goes to the left of the chord and the
             ' orientation flips to counterclockwise. Otherwise the center is on the right and
             ' the arc runs clockwise.
@@ -296,7 +296,7 @@ Public Class Draw
             End If
 
             Dim sDirection As String
-            sDirection = UCase(CStr(row.Cells.Item(7).Value))
+            sDirection = UCase(CStr(row.Cells.Item(colIndex.eRadialAngle).Value))
             Dim dDirection As Double = getDirectionFromString(sDirection, dLastAngle)
             If Double.IsNaN(dDirection) Then
                 Return
@@ -343,10 +343,10 @@ Public Class Draw
         If (relocateCOGO) Then
             MovePoint(row, ptEnd)
         End If
-        row.Cells.Item(10).Value = Util.DistanceToString(arc.Length)
+        row.Cells.Item(colIndex.eArcLength).Value = Util.DistanceToString(arc.Length)
 
-        Util.FormatCell(row.Cells(10), True, False)
-        row.Cells.Item(15).Value = Util.pointToString_raw(ptEnd)
+        Util.FormatCell(row.Cells(colIndex.eArcLength), True, False)
+        row.Cells.Item(colIndex.eLastPoint).Value = Util.pointToString_raw(ptEnd)
 
         Dim radialEndPointTangentDirection As Double
         ' Cell 16 gets the tangent direction at the arc's end, which the next row uses as its
@@ -355,10 +355,10 @@ Public Class Draw
         ' leaves heading pi.
         If bChangedOrientation Then
             radialEndPointTangentDirection = dEndAngle + Math.PI / 2
-            row.Cells.Item(16).Value = radialEndPointTangentDirection.ToString
+            row.Cells.Item(colIndex.eLastAngle).Value = radialEndPointTangentDirection.ToString
         Else
             radialEndPointTangentDirection = dEndAngle - Math.PI / 2
-            row.Cells.Item(16).Value = radialEndPointTangentDirection.ToString
+            row.Cells.Item(colIndex.eLastAngle).Value = radialEndPointTangentDirection.ToString
         End If
 
         ' Chord-defined arcs write back the derived radial direction and delta. Radial-defined
@@ -366,10 +366,10 @@ Public Class Draw
         ' length.
         If eArcType = BelretecCOGOPalette.Data.ArcDefinitionType.eByChord Then
             DrawArc(arc, bCurrent)
-            row.Cells.Item(7).Value = Util.AngleToBearing(radialStartDirection, 3)
-            row.Cells.Item(9).Value = Util.RadianAngleToDegreeString(arc.TotalAngle, 3)
-            Util.FormatCell(row.Cells(7), True, False)
-            Util.FormatCell(row.Cells(9), True, False)
+            row.Cells.Item(colIndex.eRadialAngle).Value = Util.AngleToBearing(radialStartDirection, 3)
+            row.Cells.Item(colIndex.eDeltaAngle).Value = Util.RadianAngleToDegreeString(arc.TotalAngle, 3)
+            Util.FormatCell(row.Cells(colIndex.eRadialAngle), True, False)
+            Util.FormatCell(row.Cells(colIndex.eDeltaAngle), True, False)
 
         Else
             Dim pline As New Autodesk.AutoCAD.DatabaseServices.Polyline(3)
@@ -388,8 +388,8 @@ Public Class Draw
             Dim chordLength As Double
             Util.GetDirectionAndLength2d(lastPoint, ptEnd, chordDirection, chordLength)
 
-            row.Cells.Item(2).Value = Util.AngleToBearing(chordDirection, 3)
-            row.Cells.Item(4).Value = Util.DistanceToString(chordLength)
+            row.Cells.Item(colIndex.eDirection).Value = Util.AngleToBearing(chordDirection, 3)
+            row.Cells.Item(colIndex.eLength).Value = Util.DistanceToString(chordLength)
         End If
     End Sub
 
@@ -679,11 +679,11 @@ Public Class Draw
 
     Public Shared Sub MovePoint(row As DataGridViewRow, pt As Point3d)
         'see if there is a linked point that needs to be moved
-        Dim sLocation As String = CStr(row.Cells.Item(13).Value)
+        Dim sLocation As String = CStr(row.Cells.Item(colIndex.ePoint).Value)
         ' An empty cell 13 means the row has no linked point, so nothing moves.
         If String.IsNullOrEmpty(sLocation) Then Return
 
-        Dim sCogoId As String = CStr(row.Cells.Item(14).Value)
+        Dim sCogoId As String = CStr(row.Cells.Item(colIndex.eHandle).Value)
         ' A missing or unreadable point number in cell 14 unlinks the row by clearing both
         ' cells.
         If String.IsNullOrEmpty(sCogoId) Then
@@ -701,15 +701,15 @@ Public Class Draw
         ' After a successful move, cell 13 is rewritten with sLocation. On failure the link is
         ' dropped.
         If (Util.relocateCogoPoint(pt, nCogoId, sLocation)) Then
-            row.Cells.Item(13).Value = sLocation
+            row.Cells.Item(colIndex.ePoint).Value = sLocation
         Else
             cleanDerivedCogoInfo(row)
         End If
     End Sub
 
     Private Shared Sub cleanDerivedCogoInfo(row As DataGridViewRow)
-        row.Cells.Item(13).Value = String.Empty
-        row.Cells.Item(14).Value = String.Empty
+        row.Cells.Item(colIndex.ePoint).Value = String.Empty
+        row.Cells.Item(colIndex.eHandle).Value = String.Empty
     End Sub
 
     Public Shared Sub Clear()

@@ -39,11 +39,11 @@ Public Class ExportGraphics
             End If
             ' Cell 15 holds the row's computed point; rows whose text does not parse to a point
             ' are skipped.
-            curPt = Util.StringToPoint2d(CStr(row.Cells(15).Value))
+            curPt = Util.StringToPoint2d(CStr(row.Cells(colIndex.eLastPoint).Value))
             If Not curPt.HasValue Then
                 Continue For
             End If
-            Dim rowType As String = row.Cells(0).Value.ToString()
+            Dim rowType As String = row.Cells(colIndex.eSide).Value.ToString()
             ' A side shot is a separate two-vertex line and leaves prevPt alone, so the next
             ' course still starts at the station. Both vertices are inserted at index 0, so the
             ' line runs from the shot point back to the station.
@@ -58,13 +58,13 @@ Public Class ExportGraphics
                 ' A row's bulge describes the arc that ends at that row's point; createPolyline
                 ' moves it onto the starting vertex.
                 If rowType = "Arc" Then
-                    Dim strRadius As String = row.Cells(8).Value.ToString()
+                    Dim strRadius As String = row.Cells(colIndex.eRadius).Value.ToString()
                     Dim radius As Double = Convert.ToDouble(strRadius)
 
                     Dim theSegment As TraverseSegment = DataGridPage.getSegmentObject(row)
                     If theSegment.ArcType = ArcDefinitionType.eByChord Then
-                        Dim strAngle As String = row.Cells(9).Value.ToString()
-                        Dim bFlip As Boolean = Util.convertToBoolean(row.Cells(12).Value, False)
+                        Dim strAngle As String = row.Cells(colIndex.eDeltaAngle).Value.ToString()
+                        Dim bFlip As Boolean = Util.convertToBoolean(row.Cells(colIndex.eFlip).Value, False)
                         bulge = calcBulgeForArcSegement(strAngle, radius, bFlip)
                     Else
                         ' Arcs not defined by chord route through the point |radius| away from the
@@ -114,11 +114,11 @@ Public Class ExportGraphics
                 Exit For
             End If
             ' In the balanced grid the computed point is in cell 7, not 15.
-            curPt = Util.StringToPoint2d(row.Cells(7).Value.ToString())
+            curPt = Util.StringToPoint2d(row.Cells(BalancePage.cTrvIndex.eXY).Value.ToString())
             If Not curPt.HasValue Then
                 Continue For
             End If
-            Dim rowType As String = row.Cells(0).Value.ToString()
+            Dim rowType As String = row.Cells(BalancePage.cTrvIndex.eSide).Value.ToString()
             Dim bulge As Double = 0
             If (rowType = "Point") Then
                 Dim temp As Polyline = createPolyline(ptList, bulgeList)
@@ -194,7 +194,7 @@ Public Class ExportGraphics
             If row.IsNewRow Then
                 Continue For
             End If
-            Dim strPt As String = CStr(row.Cells(15).Value)
+            Dim strPt As String = CStr(row.Cells(colIndex.eLastPoint).Value)
             If Util.StringToPoint(strPt) Is Nothing Then Continue For
             Dim pt As Point3d = Util.StringToPoint(strPt).Value
             ptItemList.Add(New PointItem(pt, row.Index))
@@ -221,12 +221,12 @@ Public Class ExportGraphics
             If row.Index.Equals(0) OrElse row.Index >= grid.Rows.Count - 2 Then
                 Continue For
             End If
-            Dim rowType As String = row.Cells(0).Value.ToString()
+            Dim rowType As String = row.Cells(BalancePage.cTrvIndex.eSide).Value.ToString()
             ' "Radial In" rows are not added as points.
             If rowType = "Radial In" Then
                 Continue For
             End If
-            Dim strPt As String = row.Cells(7).Value.ToString()
+            Dim strPt As String = row.Cells(BalancePage.cTrvIndex.eXY).Value.ToString()
             Dim pt As Point3d = Util.StringToPoint(strPt).Value
             ptItemList.Add(New PointItem(pt, row.Index))
         Next
@@ -326,14 +326,14 @@ Public Class ExportGraphics
     End Function
 
     Private Shared Function calcBulgeForBalancedArcRow(ByVal lastPt As Point2d, ByVal row As DataGridViewRow) As Double
-        Dim strAngle As String = row.Cells(2).Value.ToString()
+        Dim strAngle As String = row.Cells(BalancePage.cTrvIndex.eDirection).Value.ToString()
         Dim dDirection As Double = 0
         Util.GetAngleFromString(strAngle, dDirection, AngleType.eBearing)
-        Dim strDistance As String = row.Cells(3).Value.ToString()
+        Dim strDistance As String = row.Cells(BalancePage.cTrvIndex.eDistance).Value.ToString()
         Dim dDistance As Double = 0
         Util.GetDistance(strDistance, dDistance)
-        Dim dRadius As Double = Convert.ToDouble(row.Cells(21).Value)
-        Dim bFlip As Boolean = Util.convertToBoolean(row.Cells(22).Value, False)
+        Dim dRadius As Double = Convert.ToDouble(row.Cells(BalancePage.cTrvIndex.eRadius).Value)
+        Dim bFlip As Boolean = Util.convertToBoolean(row.Cells(BalancePage.cTrvIndex.eFlip).Value, False)
 
         Dim dDeltaAngle As Double = BalancePage.retrieveDeltaAngleFromEntryPage(row)
         Dim polylineArc As Autodesk.AutoCAD.DatabaseServices.Arc = Draw.ArcByChord(dDistance, dDirection, dRadius, Util.point2dTo3d(lastPt), dDeltaAngle, bFlip)
@@ -355,14 +355,14 @@ Public Class ExportGraphics
         For Each item As PointItem In ptItemList
             If item.createNew Then
                 Dim row = grid.Rows(item.rowIndex)
-                Dim strPtNum As String = DirectCast(row.Cells(13).Value, String)
-                Dim strHandle As String = DirectCast(row.Cells(14).Value, String)
+                Dim strPtNum As String = DirectCast(row.Cells(colIndex.ePoint).Value, String)
+                Dim strHandle As String = DirectCast(row.Cells(colIndex.eHandle).Value, String)
                 ' Rows that already hold both a number and a handle keep them.
                 If String.IsNullOrEmpty(strPtNum) OrElse String.IsNullOrEmpty(strHandle) Then
-                    row.Cells(13).Value = item.ptNum.ToString()
+                    row.Cells(colIndex.ePoint).Value = item.ptNum.ToString()
                     ' The handle is written as its decimal Long value, not in hex.
-                    row.Cells(14).Value = item.ptHandle.ToString()
-                    Util.FormatCell(row.Cells(13), True, True)
+                    row.Cells(colIndex.eHandle).Value = item.ptHandle.ToString()
+                    Util.FormatCell(row.Cells(colIndex.ePoint), True, True)
                 End If
             End If
         Next

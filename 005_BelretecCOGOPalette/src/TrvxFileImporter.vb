@@ -73,7 +73,7 @@ Friend Class TrvxFileImporter
         Dim row As DataGridViewRow = rows(rows.Add())
         row.Cells(TrvxColIndex.eSide).Value = "Point"
         row.Cells(TrvxColIndex.ePointDiscription).Value = sPoint
-        row.Cells(18).Value = sPoint
+        row.Cells(colIndex.eControl).Value = sPoint
     End Sub
 
     Private Sub skipScaleAndRotation(ByVal sr As StreamReader)
@@ -148,7 +148,7 @@ Friend Class TrvxFileImporter
         row.Cells(TrvxColIndex.eSide).Value = "Line"
         Dim sVal As String = tokens(1)
         row.Cells(TrvxColIndex.eAngle).Value = If(sVal = String.Empty, "0", sVal)
-        row.Cells(3).Value = tokens(2)
+        row.Cells(colIndex.eDistance).Value = tokens(2)
     End Sub
 
 
@@ -159,34 +159,34 @@ Friend Class TrvxFileImporter
         ' left (counter-clockwise) arc has a negative radius, as Draw.ProcessArc reads it.
         Dim bLeft As Boolean = isNegativeValueInString(sVal)
         Dim sDirection As String = If(bLeft, "R90", "L90")
-        row.Cells(8).Value = negateValueInString(sVal)
-        row.Cells(7).Value = sDirection
+        row.Cells(colIndex.eRadius).Value = negateValueInString(sVal)
+        row.Cells(colIndex.eRadialAngle).Value = sDirection
 
         sVal = tokens(4)
-        row.Cells(9).Value = sVal
+        row.Cells(colIndex.eDeltaAngle).Value = sVal
     End Sub
 
     Private Sub importChordCurve(ByVal tokens As String(), ByVal row As DataGridViewRow)
         row.Cells(TrvxColIndex.eSide).Value = "Arc"
 
         row.Cells(TrvxColIndex.eAngle).Value = tokens(1)
-        row.Cells(3).Value = tokens(2)
+        row.Cells(colIndex.eDistance).Value = tokens(2)
 
         Dim sVal As String = tokens(3)
-        row.Cells(8).Value = absoluteValueInString(sVal)
+        row.Cells(colIndex.eRadius).Value = absoluteValueInString(sVal)
         ' This stores a Boolean, not text. It is True when tokens(3) has no leading minus.
-        row.Cells(12).Value = Not isNegativeValueInString(sVal) 'clockwise rotation
+        row.Cells(colIndex.eFlip).Value = Not isNegativeValueInString(sVal) 'clockwise rotation
     End Sub
 
     Private Sub importRadialCurve(ByVal tokens As String(), ByVal row As DataGridViewRow)
         row.Cells(TrvxColIndex.eSide).Value = "Arc"
-        row.Cells(7).Value = tokens(1)
+        row.Cells(colIndex.eRadialAngle).Value = tokens(1)
         Dim sVal As String = tokens(3)
         ' The sign of tokens(3) is flipped for radial curves: a left (counter-clockwise) arc,
         ' positive here, has a negative radius as Draw.ProcessArc reads it.
-        row.Cells(8).Value = negateValueInString(sVal)
+        row.Cells(colIndex.eRadius).Value = negateValueInString(sVal)
         sVal = tokens(4)
-        row.Cells(9).Value = sVal
+        row.Cells(colIndex.eDeltaAngle).Value = sVal
     End Sub
 
     Private Sub importSideShot(ByVal tokens As String(), ByVal row As DataGridViewRow)
@@ -216,7 +216,7 @@ Friend Class TrvxFileImporter
     End Function
 
     ''' <summary>
-    ''' Only columns 0 to 6 are named here. The other cells are addressed by literal index.
+    ''' Only columns 0 to 6 are named here. The other cells are addressed by colIndex.
     ''' </summary>
     Private Enum TrvxColIndex As Integer
         eSide = 0
