@@ -699,7 +699,7 @@ Partial Class BalancePage
         g_deltaInterior = dExpectedTotal - dTotal
     End Sub
     Private Sub DrawTurnedAngles()
-        Dim dDirection As Double
+        Dim dTurnedAngle As Double
         Dim dOriginalBearing As Double
         Dim angType As AngleType
         Dim index As Integer
@@ -718,9 +718,9 @@ Partial Class BalancePage
                 Dim nextPoint As Point3d = StringToPoint(rowNext.Cells(cTrvIndex.eXY).Value).Value
 
 
-                Draw.DrawInteriorAngle(prevPoint, currPoint, nextPoint, False, dDirection)
+                Draw.DrawInteriorAngle(prevPoint, currPoint, nextPoint, False, dTurnedAngle)
 
-                rowNext.Cells(cTrvIndex.eTurnedAngle).Value = RadianAngleToDegreeString(dDirection, 5)
+                rowNext.Cells(cTrvIndex.eTurnedAngle).Value = RadianAngleToDegreeString(dTurnedAngle, 5)
                 g_nAngles += 1
             End If
         Next

@@ -145,34 +145,34 @@ Partial Friend Class Util
             If strDegrees Like "*TO*" Then
                 Dim toArray() As String = strDegrees.Split(New String() {"TO"}, StringSplitOptions.RemoveEmptyEntries)
                 If toArray.Length >= 2 Then
-                    Dim sLocX As String = ""
-                    Dim sLocY As String = ""
-                    Dim sLocString1 As String
-                    Dim sLocString2 As String
+                    Dim sBeforeTo As String = ""
+                    Dim sAfterTo As String = ""
+                    Dim sToPoint As String
+                    Dim sFromPoint As String
 
-                    sLocX = toArray(0)
-                    Dim k As Int32 = sLocX.Length - 1
-                    While (k >= 0) AndAlso IsNumeric(sLocX(k))
+                    sBeforeTo = toArray(0)
+                    Dim k As Int32 = sBeforeTo.Length - 1
+                    While (k >= 0) AndAlso IsNumeric(sBeforeTo(k))
                         k -= 1
                     End While
-                    sLocString2 = Microsoft.VisualBasic.Right(sLocX, sLocX.Length - k - 1)
+                    sFromPoint = Microsoft.VisualBasic.Right(sBeforeTo, sBeforeTo.Length - k - 1)
 
-                    sLocY = toArray(toArray.Length - 1)
+                    sAfterTo = toArray(toArray.Length - 1)
                     k = 0
-                    While (k < sLocY.Length) AndAlso IsNumeric(sLocY(k))
+                    While (k < sAfterTo.Length) AndAlso IsNumeric(sAfterTo(k))
                         k += 1
                     End While
-                    sLocString1 = Microsoft.VisualBasic.Left(sLocY, k)
+                    sToPoint = Microsoft.VisualBasic.Left(sAfterTo, k)
 
                     Dim pt1 As New Point3d(), pt2 As New Point3d()
-                    Dim bPt1 As Boolean = GetLocation(sLocString2, pt1)
-                    Dim bPt2 As Boolean = GetLocation(sLocString1, pt2)
+                    Dim bPt1 As Boolean = GetLocation(sFromPoint, pt1)
+                    Dim bPt2 As Boolean = GetLocation(sToPoint, pt2)
                     If bPt1 Then
                         If bPt2 Then
                             ' AngleOnPlane on the world XY plane measures counterclockwise from
                             ' +X, so the substituted value uses the same convention as the rest of
                             ' this parser.
-                            Dim sName As String = strDegrees.Replace(sLocString2 & "TO" & sLocString1, (pt1.GetVectorTo(pt2).AngleOnPlane(BelretecCOGOPalette.Util.xyz)).ToString())
+                            Dim sName As String = strDegrees.Replace(sFromPoint & "TO" & sToPoint, (pt1.GetVectorTo(pt2).AngleOnPlane(BelretecCOGOPalette.Util.xyz)).ToString())
                             If Not (sName Like "(*)") Then
                                 sName = "(" & sName & ")"
                             End If
@@ -740,7 +740,7 @@ Continuing:
                 Dim strUnit As String = dis.Substring(xx - 1)
                 Dim rawDis As String = dis.Substring(0, xx - 1)
                 If IsNumeric(rawDis) Then
-                    Dim iDouble As Double = CDbl(rawDis)
+                    Dim dValue As Double = CDbl(rawDis)
                     Dim uValue As UnitsValue = GetUnitsValueFromLinearUnitType(ambientDis.Distance.Unit.Value)
                     If UCase(strUnit) = "M" Then
                         Dim iconvertFactor As Double = UnitsConverter.GetConversionFactor(Autodesk.AutoCAD.DatabaseServices.UnitsValue.Meters, uValue)
@@ -749,14 +749,14 @@ Continuing:
                         If unitZone.ImperialToMetricConversion = ImperialToMetricConversionType.UsSurveyFoot AndAlso uValue = UnitsValue.Feet Then
                             iconvertFactor = 3.2808333333333333
                         End If
-                        dblDistance = iDouble * iconvertFactor
+                        dblDistance = dValue * iconvertFactor
                         Return True
                     ElseIf strUnit = "'" Then
                         Dim iconvertFactor As Double = UnitsConverter.GetConversionFactor(Autodesk.AutoCAD.DatabaseServices.UnitsValue.Feet, uValue)
                         If unitZone.ImperialToMetricConversion = ImperialToMetricConversionType.UsSurveyFoot AndAlso uValue = UnitsValue.Meters Then
                             iconvertFactor = 0.3048006096012192
                         End If
-                        Dim R1 As Double = iDouble * iconvertFactor
+                        Dim R1 As Double = dValue * iconvertFactor
                         'Here, We try to conver any units to internal units, display the units according to Format Units in 3 digits
                         dblDistance = Math.Round(R1, 3)
                         Return True
@@ -794,33 +794,33 @@ Continuing:
                     GoTo _False_
                 End If
 
-                Dim sLocX As String = ""
-                Dim sLocY As String = ""
-                Dim sLocString1 As String
-                Dim sLocString2 As String
+                Dim sBeforeTo As String = ""
+                Dim sAfterTo As String = ""
+                Dim sToPoint As String
+                Dim sFromPoint As String
 
-                sLocX = toArray(0)
-                Dim k As Int32 = sLocX.Length - 1
-                While (k >= 0) AndAlso IsNumeric(sLocX(k))
+                sBeforeTo = toArray(0)
+                Dim k As Int32 = sBeforeTo.Length - 1
+                While (k >= 0) AndAlso IsNumeric(sBeforeTo(k))
                     k -= 1
                 End While
-                sLocString2 = Microsoft.VisualBasic.Right(sLocX, sLocX.Length - k - 1)
+                sFromPoint = Microsoft.VisualBasic.Right(sBeforeTo, sBeforeTo.Length - k - 1)
 
-                sLocY = toArray(toArray.Length - 1)
+                sAfterTo = toArray(toArray.Length - 1)
                 k = 0
-                While (k < sLocY.Length) AndAlso IsNumeric(sLocY(k))
+                While (k < sAfterTo.Length) AndAlso IsNumeric(sAfterTo(k))
                     k += 1
                 End While
-                sLocString1 = Microsoft.VisualBasic.Left(sLocY, k)
+                sToPoint = Microsoft.VisualBasic.Left(sAfterTo, k)
 
                 Dim pt1 As New Point3d(), pt2 As New Point3d()
-                Dim bPt1 As Boolean = GetLocation(sLocString2, pt1)
-                Dim bPt2 As Boolean = GetLocation(sLocString1, pt2)
+                Dim bPt1 As Boolean = GetLocation(sFromPoint, pt1)
+                Dim bPt2 As Boolean = GetLocation(sToPoint, pt2)
                 If bPt1 Then
                     If bPt2 Then
                         Dim p1 As Point2d = pt1.Convert2d(BelretecCOGOPalette.Util.xyz)
                         Dim p2 As Point2d = pt2.Convert2d(BelretecCOGOPalette.Util.xyz)
-                        Dim sName As String = strCurDistance.Replace(sLocString2 & "TO" & sLocString1, (p1.GetDistanceTo(p2)).ToString())
+                        Dim sName As String = strCurDistance.Replace(sFromPoint & "TO" & sToPoint, (p1.GetDistanceTo(p2)).ToString())
                         If Not (sName Like "(*)") Then
                             sName = "(" & sName & ")"
                         End If
