@@ -50,7 +50,7 @@ Partial Class BalancePage
     Private g_beginRow As DataGridViewRow
     Private g_closeRow As DataGridViewRow
     Private g_cw As Boolean
-    Private Sub ReportPage_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+    Private Sub BalancePage_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' Rebuilds only on the first paint after Commands.bTraversePageVisible is false; later
         ' repaints do not reread the entry grid.
         If Commands.bTraversePageVisible = False Then
@@ -120,7 +120,7 @@ Partial Class BalancePage
                 pointText = pointToString_raw(pt)
                 row.Cells(cTrvIndex.eXY).Value = pointText
                 row.Cells(cTrvIndex.eOrgXY).Value = pointText
-            ElseIf row.Cells(0).Value.Equals("Totals") Then
+            ElseIf row.Cells(cTrvIndex.eSide).Value.Equals("Totals") Then
                 Exit For
             Else
                 Dim prow As DataGridViewRow = TraverseGrid.Rows(row.Index - 1) 'get the previouse row
@@ -272,9 +272,9 @@ Partial Class BalancePage
         Dim dataGridDataEntry As DataGridView = Commands.m_DataGridPage.DataEntryGrid
         Dim nEntryRowIndex As Integer = CInt(row.Cells(cTrvIndex.eOrgSide).Value())
         Dim entryRow As DataGridViewRow = dataGridDataEntry.Rows(nEntryRowIndex)
-        Dim value As String = entryRow.Cells(9).Value.ToString()
+        Dim value As String = entryRow.Cells(colIndex.eDeltaAngle).Value.ToString()
         Dim dDeltaAngle As Double
-        Dim bValways As Boolean = GetDeltaAngleFromString(value, dDeltaAngle)
+        GetDeltaAngleFromString(value, dDeltaAngle)
         retrieveDeltaAngleFromEntryPage = dDeltaAngle
     End Function
     ''' <summary>
@@ -440,7 +440,7 @@ Partial Class BalancePage
         Dim deltaIndex As Integer = 0
         For iRow As Integer = 0 To r1
             Dim entryRow As DataGridViewRow = entryGrid.Rows(iRow)
-            Dim cellData As String = entryRow.Cells(0).Value
+            Dim cellData As String = entryRow.Cells(colIndex.eSide).Value
 
             If cellData = "Side Shot" Then
                 deltaIndex -= 1
@@ -453,10 +453,10 @@ Partial Class BalancePage
             row.Cells(cTrvIndex.eOrgSide).Value = entryRow.Index
             If iRow = 0 Then
                 row.Cells(cTrvIndex.eSide).Value = cellData
-                row.Cells(cTrvIndex.eControl).Value = entryRow.Cells(5).Value
+                row.Cells(cTrvIndex.eControl).Value = entryRow.Cells(colIndex.eLocation).Value
             Else
-                row.Cells(cTrvIndex.eRadius).Value = entryRow.Cells(8).Value
-                row.Cells(cTrvIndex.eFlip).Value = entryRow.Cells(12).Value
+                row.Cells(cTrvIndex.eRadius).Value = entryRow.Cells(colIndex.eRadius).Value
+                row.Cells(cTrvIndex.eFlip).Value = entryRow.Cells(colIndex.eFlip).Value
                 Dim bRadial As Boolean = False
                 Dim segment As Data.TraverseSegment = Nothing
                 If cellData = "Arc" Then
@@ -475,11 +475,11 @@ Partial Class BalancePage
                 ' distance. The minus sign is dropped only from the distance; eRadius keeps it
                 ' because DrawFigure multiplies radius by delta angle to pick the arc direction.
                 If bRadial Then
-                    Dim radialDelta As String
-                    radialDelta = row.Cells(cTrvIndex.eRadius).Value
-                    Dim str As String = radialDelta
-                    If (radialDelta.StartsWith("-")) Then
-                        str = radialDelta.Substring(1)
+                    Dim sRadius As String
+                    sRadius = row.Cells(cTrvIndex.eRadius).Value
+                    Dim str As String = sRadius
+                    If (sRadius.StartsWith("-")) Then
+                        str = sRadius.Substring(1)
                     End If
                     row.Cells(cTrvIndex.eDistance).Value = str
                     row.Cells(cTrvIndex.eOrgDistance).Value = str
@@ -491,7 +491,7 @@ Partial Class BalancePage
                     deltaIndex += 1
                     Dim rowOut As DataGridViewRow = TraverseGrid.Rows(newIndex)
                     rowOut.Cells(cTrvIndex.eSide).Value = "Radial Out"
-                    rowOut.Cells(cTrvIndex.eControl).Value = entryRow.Cells(18).Value
+                    rowOut.Cells(cTrvIndex.eControl).Value = entryRow.Cells(colIndex.eControl).Value
                     Dim bearingAngleOut As String = AngleToBearing(segment.RadialOutAngle, 4)
                     rowOut.Cells(cTrvIndex.eDirection).Value = bearingAngleOut
                     rowOut.Cells(cTrvIndex.eOrgDirection).Value = bearingAngleOut
@@ -499,13 +499,13 @@ Partial Class BalancePage
                     rowOut.Cells(cTrvIndex.eOrgDistance).Value = str
                     rowOut.Cells(cTrvIndex.eOrgSide).Value = entryRow.Index
 
-                    rowOut.Cells(cTrvIndex.eRadius).Value = entryRow.Cells(8).Value
+                    rowOut.Cells(cTrvIndex.eRadius).Value = entryRow.Cells(colIndex.eRadius).Value
                 Else
-                    row.Cells(cTrvIndex.eControl).Value = entryRow.Cells(18).Value
-                    row.Cells(cTrvIndex.eDirection).Value = entryRow.Cells(2).Value
-                    row.Cells(cTrvIndex.eDistance).Value = entryRow.Cells(4).Value
-                    row.Cells(cTrvIndex.eOrgDirection).Value = entryRow.Cells(2).Value
-                    row.Cells(cTrvIndex.eOrgDistance).Value = entryRow.Cells(4).Value
+                    row.Cells(cTrvIndex.eControl).Value = entryRow.Cells(colIndex.eControl).Value
+                    row.Cells(cTrvIndex.eDirection).Value = entryRow.Cells(colIndex.eDirection).Value
+                    row.Cells(cTrvIndex.eDistance).Value = entryRow.Cells(colIndex.eLength).Value
+                    row.Cells(cTrvIndex.eOrgDirection).Value = entryRow.Cells(colIndex.eDirection).Value
+                    row.Cells(cTrvIndex.eOrgDistance).Value = entryRow.Cells(colIndex.eLength).Value
                 End If
             End If
 
@@ -632,7 +632,7 @@ Partial Class BalancePage
             Dim rowTraverse As DataGridViewRow = TraverseGrid.Rows(TraverseGrid.CurrentCell.RowIndex)
             Dim index As Integer = Convert.ToInt32(rowTraverse.Cells(cTrvIndex.eOrgSide).Value())
             Dim entryRow As DataGridViewRow = entryGrid.Rows(index)
-            entryRow.Cells(18).Value = rowTraverse.Cells(cTrvIndex.eControl).Value
+            entryRow.Cells(colIndex.eControl).Value = rowTraverse.Cells(cTrvIndex.eControl).Value
         End If
         UpdateFigure()
     End Sub
@@ -695,11 +695,11 @@ Partial Class BalancePage
 
         ' A closed figure with n vertices has interior angles summing to (n − 2)π, so 4 angles
         ' should total 2π. g_deltaInterior is that expected sum minus the measured total.
-        Dim votes As Double = (g_nAngles - 2) * Math.PI
-        g_deltaInterior = votes - dTotal
+        Dim dExpectedTotal As Double = (g_nAngles - 2) * Math.PI
+        g_deltaInterior = dExpectedTotal - dTotal
     End Sub
     Private Sub DrawTurnedAngles()
-        Dim dDirection As Double
+        Dim dTurnedAngle As Double
         Dim dOriginalBearing As Double
         Dim angType As AngleType
         Dim index As Integer
@@ -718,9 +718,9 @@ Partial Class BalancePage
                 Dim nextPoint As Point3d = StringToPoint(rowNext.Cells(cTrvIndex.eXY).Value).Value
 
 
-                Draw.DrawInteriorAngle(prevPoint, currPoint, nextPoint, False, dDirection)
+                Draw.DrawInteriorAngle(prevPoint, currPoint, nextPoint, False, dTurnedAngle)
 
-                rowNext.Cells(cTrvIndex.eTurnedAngle).Value = RadianAngleToDegreeString(dDirection, 5)
+                rowNext.Cells(cTrvIndex.eTurnedAngle).Value = RadianAngleToDegreeString(dTurnedAngle, 5)
                 g_nAngles += 1
             End If
         Next
@@ -775,7 +775,7 @@ Partial Class BalancePage
         ExportGraphics.AddBalancedTraverseAsPolyline(TraverseGrid)
     End Sub
     Private Sub AddCogoPointsButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddCogoPointsButton.Click
-        ExportGraphics.AddBalancedGogoPoints(TraverseGrid)
+        ExportGraphics.AddBalancedCogoPoints(TraverseGrid)
     End Sub
 
     ''' <summary>

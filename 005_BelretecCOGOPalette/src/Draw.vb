@@ -46,10 +46,10 @@ Public Class Draw
         lastAngle = 0.0
         If Not lastRow Is Nothing Then
             Try
-                sArray = Split(CStr(lastRow.Cells.Item(15).Value), ",")
+                sArray = Split(CStr(lastRow.Cells.Item(colIndex.eLastPoint).Value), ",")
                 If sArray.Length = 2 Then
                     lastPoint = New Point3d(CDbl(sArray(0)), CDbl(sArray(1)), 0.0#)
-                    lastAngle = CDbl(lastRow.Cells.Item(16).Value)
+                    lastAngle = CDbl(lastRow.Cells.Item(colIndex.eLastAngle).Value)
                 Else
                     lastPoint = Commands.g_traverse.POB
                 End If
@@ -59,7 +59,7 @@ Public Class Draw
         End If
 
         Try
-            Dim sName As String = CStr(row.Cells.Item(0).Value)
+            Dim sName As String = CStr(row.Cells.Item(colIndex.eSide).Value)
             If sName = "Arc" Then
                 ProcessArc(row, lastPoint, lastAngle, relocateCOGO, bCurrent)
             Else
@@ -81,21 +81,21 @@ Public Class Draw
                                   Optional bCurrent As Boolean = False)
         Dim sBearing As String
         Dim sDistance As String
-        sBearing = Trim(UCase(CStr(row.Cells.Item(1).Value)))
-        sDistance = UCase(CStr(row.Cells.Item(3).Value))
+        sBearing = Trim(UCase(CStr(row.Cells.Item(colIndex.eAngle).Value)))
+        sDistance = UCase(CStr(row.Cells.Item(colIndex.eDistance).Value))
 
         Dim bDrawn As Boolean
         bDrawn = False
         Dim pname As String
         With row
-            pname = CStr(.Cells(0).Value)
+            pname = CStr(.Cells(colIndex.eSide).Value)
         End With
         If pname = "Line" OrElse pname = "Side Shot" Then
             bDrawn = True
         End If
 
-        Dim bForward As Boolean
-        bForward = Util.convertToBoolean(row.Cells(6).Value, False)
+        Dim bReverse As Boolean
+        bReverse = Util.convertToBoolean(row.Cells(colIndex.eReverse).Value, False)
 
 
         Dim dBrngCrsAngl, dDistance As Double
@@ -119,7 +119,7 @@ Public Class Draw
 
         If dDistance <> 0.0# AndAlso Not Double.IsNaN(dBrngCrsAngl) Then
 
-            row.Cells.Item(4).Value = Util.DistanceToString(dDistance)
+            row.Cells.Item(colIndex.eLength).Value = Util.DistanceToString(dDistance)
             ' A course angle is measured from the back direction of the previous leg: last +
             ' pi - angle. With last 0 (east) and 90 degrees this gives pi/2. A deflection is
             ' added to the previous direction. A bearing is used as is.
@@ -130,10 +130,10 @@ Public Class Draw
             End If
             ' When cell 6 is true, the direction is turned half a turn before the leg is
             ' built.
-            If bForward Then
+            If bReverse Then
                 dBrngCrsAngl += Math.PI
             End If
-            row.Cells.Item(2).Value = Util.AngleToBearing(dBrngCrsAngl, 3)
+            row.Cells.Item(colIndex.eDirection).Value = Util.AngleToBearing(dBrngCrsAngl, 3)
             ' Directions are counterclockwise from the X axis. Distance 100 at pi/2 gives an
             ' end point 100 units in +Y from lastPoint.
             Dim vec As New Vector3d(dDistance, 0.0#, 0.0#)
@@ -163,19 +163,19 @@ Public Class Draw
             End If
             ' Cells 15 and 16 are read by the next row's DrawRow as its start point and
             ' previous direction, so rows must be processed in grid order.
-            row.Cells.Item(15).Value = Util.pointToString_raw(pt1)
-            row.Cells.Item(16).Value = dBrngCrsAngl.ToString
+            row.Cells.Item(colIndex.eLastPoint).Value = Util.pointToString_raw(pt1)
+            row.Cells.Item(colIndex.eLastAngle).Value = dBrngCrsAngl.ToString
             If dLastAngle < 0.0# Then
                 dLastAngle = dLastAngle + 2 * Math.PI
             End If
             ' Cell 17 gets the dimension's measurement, or 0 when DrawAngle drew nothing.
-            row.Cells.Item(17).Value = dInteriorAngle
+            row.Cells.Item(colIndex.eTurnedAngle).Value = dInteriorAngle
         Else
             Dim sLocation As String
             Dim pt1 As New Point3d
-            sLocation = CStr(row.Cells.Item(5).Value)
+            sLocation = CStr(row.Cells.Item(colIndex.eLocation).Value)
             If Util.GetLocation(sLocation, pt1) Then
-                row.Cells.Item(15).Value = Util.pointToString_raw(pt1)
+                row.Cells.Item(colIndex.eLastPoint).Value = Util.pointToString_raw(pt1)
                 ' The first grid row has no previous leg, so only its point is stored and its
                 ' direction set to 0.
                 If row.Index > 0 Then
@@ -185,11 +185,11 @@ Public Class Draw
 
                     Util.GetDirectionAndLength2d(lastPoint, pt1, angle, dist)
 
-                    row.Cells.Item(4).Value = Util.DistanceToString(dist)
-                    row.Cells.Item(2).Value = Util.AngleToBearing(angle, 3)
-                    row.Cells.Item(16).Value = angle
+                    row.Cells.Item(colIndex.eLength).Value = Util.DistanceToString(dist)
+                    row.Cells.Item(colIndex.eDirection).Value = Util.AngleToBearing(angle, 3)
+                    row.Cells.Item(colIndex.eLastAngle).Value = angle
                 Else
-                    row.Cells.Item(16).Value = 0
+                    row.Cells.Item(colIndex.eLastAngle).Value = 0
                 End If
                 lastPoint = pt1
             End If
@@ -199,19 +199,19 @@ Public Class Draw
     Public Shared Sub ProcessArc(ByRef row As DataGridViewRow, _
                                  lastPoint As Point3d, _
                                  dLastAngle As Double, _
-                                 relocateGOGO As Boolean, _
+                                 relocateCOGO As Boolean, _
                                  Optional bCurrent As Boolean = False)
-        Dim sRadius As String = UCase(CStr(row.Cells.Item(8).Value))
+        Dim sRadius As String = UCase(CStr(row.Cells.Item(colIndex.eRadius).Value))
         If Not IsNumeric(sRadius) Then
             Return
         End If
 
 
         Dim sDistance As String
-        sDistance = UCase(CStr(row.Cells.Item(3).Value))
+        sDistance = UCase(CStr(row.Cells.Item(colIndex.eDistance).Value))
 
         Dim sDeltaAngle As String
-        sDeltaAngle = UCase(CStr(row.Cells.Item(9).Value))
+        sDeltaAngle = UCase(CStr(row.Cells.Item(colIndex.eDeltaAngle).Value))
 
         Dim eArcType As BelretecCOGOPalette.Data.ArcDefinitionType
         ' A numeric chord length in cell 3 takes precedence over a delta angle in cell 9. With
@@ -247,15 +247,15 @@ Public Class Draw
                 Return
             End If
 
-            Dim sChordBearing As String = UCase(CStr(row.Cells.Item(1).Value))
+            Dim sChordBearing As String = UCase(CStr(row.Cells.Item(colIndex.eAngle).Value))
             Dim dChordAngle As Double = getDirectionFromString(sChordBearing, dLastAngle)
 
             If Double.IsNaN(dChordAngle) Then
                 Return
             End If
 
-            row.Cells.Item(2).Value = Util.AngleToBearing(dChordAngle, 3)
-            row.Cells.Item(4).Value = Util.DistanceToString(dChordLength)
+            row.Cells.Item(colIndex.eDirection).Value = Util.AngleToBearing(dChordAngle, 3)
+            row.Cells.Item(colIndex.eLength).Value = Util.DistanceToString(dChordLength)
             Dim newVec = New Vector3d(dChordLength, 0.0, 0.0)
             newVec = newVec.RotateBy(dChordAngle, Vector3d.ZAxis)
             ptEnd = lastPoint + newVec
@@ -270,12 +270,12 @@ Public Class Draw
             newVec = New Vector3d(YVec, 0.0, 0.0)
             newVec = newVec.RotateBy(dChordAngle, Vector3d.ZAxis)
             newVec = newVec.RotateBy(Math.PI / 2, Vector3d.ZAxis)
-            Dim bArcWidthPt As Boolean
-            bArcWidthPt = Util.convertToBoolean(row.Cells(12).Value, False)
+            Dim bFlip As Boolean
+            bFlip = Util.convertToBoolean(row.Cells(colIndex.eFlip).Value, False)
             ' When cell 12 is true the center goes to the left of the chord and the
             ' orientation flips to counterclockwise. Otherwise the center is on the right and
             ' the arc runs clockwise.
-            If bArcWidthPt Then
+            If bFlip Then
                 ptCenter = pt + newVec
                 bChangedOrientation = Not bChangedOrientation
             Else
@@ -288,16 +288,15 @@ Public Class Draw
             End If
 
             Dim dDeltaAngle As Double
-            Dim sDeltaAngleType As String = sDeltaAngle
 
             Dim eAngleType As AngleType
             eAngleType = AngleType.eBearing
-            If Not Util.GetAngleFromString(sDeltaAngleType, dDeltaAngle, eAngleType) Then
+            If Not Util.GetAngleFromString(sDeltaAngle, dDeltaAngle, eAngleType) Then
                 Return
             End If
 
             Dim sDirection As String
-            sDirection = UCase(CStr(row.Cells.Item(7).Value))
+            sDirection = UCase(CStr(row.Cells.Item(colIndex.eRadialAngle).Value))
             Dim dDirection As Double = getDirectionFromString(sDirection, dLastAngle)
             If Double.IsNaN(dDirection) Then
                 Return
@@ -341,13 +340,13 @@ Public Class Draw
         Else
             arc = New Arc(ptCenter, Math.Abs(dRadius), dBeginAngle, dEndAngle)
         End If
-        If (relocateGOGO) Then
+        If (relocateCOGO) Then
             MovePoint(row, ptEnd)
         End If
-        row.Cells.Item(10).Value = Util.DistanceToString(arc.Length)
+        row.Cells.Item(colIndex.eArcLength).Value = Util.DistanceToString(arc.Length)
 
-        Util.FormatCell(row.Cells(10), True, False)
-        row.Cells.Item(15).Value = Util.pointToString_raw(ptEnd)
+        Util.FormatCell(row.Cells(colIndex.eArcLength), True, False)
+        row.Cells.Item(colIndex.eLastPoint).Value = Util.pointToString_raw(ptEnd)
 
         Dim radialEndPointTangentDirection As Double
         ' Cell 16 gets the tangent direction at the arc's end, which the next row uses as its
@@ -356,10 +355,10 @@ Public Class Draw
         ' leaves heading pi.
         If bChangedOrientation Then
             radialEndPointTangentDirection = dEndAngle + Math.PI / 2
-            row.Cells.Item(16).Value = radialEndPointTangentDirection.ToString
+            row.Cells.Item(colIndex.eLastAngle).Value = radialEndPointTangentDirection.ToString
         Else
             radialEndPointTangentDirection = dEndAngle - Math.PI / 2
-            row.Cells.Item(16).Value = radialEndPointTangentDirection.ToString
+            row.Cells.Item(colIndex.eLastAngle).Value = radialEndPointTangentDirection.ToString
         End If
 
         ' Chord-defined arcs write back the derived radial direction and delta. Radial-defined
@@ -367,10 +366,10 @@ Public Class Draw
         ' length.
         If eArcType = BelretecCOGOPalette.Data.ArcDefinitionType.eByChord Then
             DrawArc(arc, bCurrent)
-            row.Cells.Item(7).Value = Util.AngleToBearing(radialStartDirection, 3)
-            row.Cells.Item(9).Value = Util.RadianAngleToDegreeString(arc.TotalAngle, 3)
-            Util.FormatCell(row.Cells(7), True, False)
-            Util.FormatCell(row.Cells(9), True, False)
+            row.Cells.Item(colIndex.eRadialAngle).Value = Util.AngleToBearing(radialStartDirection, 3)
+            row.Cells.Item(colIndex.eDeltaAngle).Value = Util.RadianAngleToDegreeString(arc.TotalAngle, 3)
+            Util.FormatCell(row.Cells(colIndex.eRadialAngle), True, False)
+            Util.FormatCell(row.Cells(colIndex.eDeltaAngle), True, False)
 
         Else
             Dim pline As New Autodesk.AutoCAD.DatabaseServices.Polyline(3)
@@ -389,8 +388,8 @@ Public Class Draw
             Dim chordLength As Double
             Util.GetDirectionAndLength2d(lastPoint, ptEnd, chordDirection, chordLength)
 
-            row.Cells.Item(2).Value = Util.AngleToBearing(chordDirection, 3)
-            row.Cells.Item(4).Value = Util.DistanceToString(chordLength)
+            row.Cells.Item(colIndex.eDirection).Value = Util.AngleToBearing(chordDirection, 3)
+            row.Cells.Item(colIndex.eLength).Value = Util.DistanceToString(chordLength)
         End If
     End Sub
 
@@ -458,8 +457,8 @@ Public Class Draw
 
             ' 1.9198621771937625 rad is 110 degrees. Lines pointing between 110 and 290
             ' degrees get text turned half a turn so it reads upright.
-            Dim dHalfPiAdjust As Double = 1.9198621771937625
-            If line.Angle > dHalfPiAdjust And line.Angle < Math.PI + dHalfPiAdjust Then
+            Dim dUprightLimit As Double = 1.9198621771937625
+            If line.Angle > dUprightLimit And line.Angle < Math.PI + dUprightLimit Then
                 mtext.Rotation = line.Angle + Math.PI
             Else
                 mtext.Rotation = line.Angle
@@ -631,7 +630,7 @@ Public Class Draw
             Dim ids As New IntegerCollection()
             Dim vector1 As Vector3d
             Dim dimRadius As Double
-            Dim dimLength As Double
+            Dim dTextAngle As Double
             Dim vector3 As New Vector3d(1.0, 0.0, 0.0)
             vector1 = pt1.GetVectorTo(cpt)
 
@@ -644,12 +643,12 @@ Public Class Draw
 
             ' This is a rotation just under half a turn, so the text point ends up near the
             ' incoming leg inside the angle. isCW picks the rotation sense.
-            dimLength = 3.1101767270538954
+            dTextAngle = 3.1101767270538954
             If isCW Then
-                dimLength = -dimLength
+                dTextAngle = -dTextAngle
             End If
 
-            vector1 = vector1.RotateBy(dimLength, Vector3d.ZAxis)
+            vector1 = vector1.RotateBy(dTextAngle, Vector3d.ZAxis)
 
             Dim pt As Point3d
             pt = cpt + vector1
@@ -680,11 +679,11 @@ Public Class Draw
 
     Public Shared Sub MovePoint(row As DataGridViewRow, pt As Point3d)
         'see if there is a linked point that needs to be moved
-        Dim sLocation As String = CStr(row.Cells.Item(13).Value)
+        Dim sLocation As String = CStr(row.Cells.Item(colIndex.ePoint).Value)
         ' An empty cell 13 means the row has no linked point, so nothing moves.
         If String.IsNullOrEmpty(sLocation) Then Return
 
-        Dim sCogoId As String = CStr(row.Cells.Item(14).Value)
+        Dim sCogoId As String = CStr(row.Cells.Item(colIndex.eHandle).Value)
         ' A missing or unreadable point number in cell 14 unlinks the row by clearing both
         ' cells.
         If String.IsNullOrEmpty(sCogoId) Then
@@ -702,15 +701,15 @@ Public Class Draw
         ' After a successful move, cell 13 is rewritten with sLocation. On failure the link is
         ' dropped.
         If (Util.relocateCogoPoint(pt, nCogoId, sLocation)) Then
-            row.Cells.Item(13).Value = sLocation
+            row.Cells.Item(colIndex.ePoint).Value = sLocation
         Else
             cleanDerivedCogoInfo(row)
         End If
     End Sub
 
     Private Shared Sub cleanDerivedCogoInfo(row As DataGridViewRow)
-        row.Cells.Item(13).Value = String.Empty
-        row.Cells.Item(14).Value = String.Empty
+        row.Cells.Item(colIndex.ePoint).Value = String.Empty
+        row.Cells.Item(colIndex.eHandle).Value = String.Empty
     End Sub
 
     Public Shared Sub Clear()
@@ -738,7 +737,7 @@ Public Class Draw
 
     Public Shared Function ArcByChord(dDist As Double, dDir As Double, dRad As Double, lastPoint As Point3d, dDeltaAngle As Double, bFlip As Boolean) As Arc
         Dim ptCenterArc, ptEnd, ptHalfway As Point3d
-        Dim dEndDirection_Lofty, dStartDirection_Lofty As Double
+        Dim dEndDirection, dStartDirection As Double
 
         Dim vector3 As New Vector3d(dDist, 0.0, 0.0)
         vector3 = vector3.RotateBy(dDir, Vector3d.ZAxis)
@@ -761,14 +760,14 @@ Public Class Draw
             ptCenterArc = ptHalfway + vector3
         End If
 
-        dStartDirection_Lofty = Util.PlanarAngleFrom3DPoints(ptCenterArc, lastPoint)
-        dEndDirection_Lofty = Util.PlanarAngleFrom3DPoints(ptCenterArc, ptEnd)
+        dStartDirection = Util.PlanarAngleFrom3DPoints(ptCenterArc, lastPoint)
+        dEndDirection = Util.PlanarAngleFrom3DPoints(ptCenterArc, ptEnd)
         ' Swap exactly when the arc is a major arc (|delta| > pi) or the center is on the
         ' right, but not both. This makes the counterclockwise Arc cover the intended side.
         If (Math.Abs(dDeltaAngle) > Math.PI) <> bArcCenterRight Then
-            Util.swap(dStartDirection_Lofty, dEndDirection_Lofty)
+            Util.swap(dStartDirection, dEndDirection)
         End If
-        Return New Arc(ptCenterArc, dRad, dStartDirection_Lofty, dEndDirection_Lofty)
+        Return New Arc(ptCenterArc, dRad, dStartDirection, dEndDirection)
     End Function
 
     Private Shared Function centerPtOnRigthSide(deltaAngle As Double, flip As Boolean) As Boolean

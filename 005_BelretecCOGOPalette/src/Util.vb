@@ -145,34 +145,34 @@ Partial Friend Class Util
             If strDegrees Like "*TO*" Then
                 Dim toArray() As String = strDegrees.Split(New String() {"TO"}, StringSplitOptions.RemoveEmptyEntries)
                 If toArray.Length >= 2 Then
-                    Dim sLocX As String = ""
-                    Dim sLocY As String = ""
-                    Dim sLocString1 As String
-                    Dim sLocString2 As String
+                    Dim sBeforeTo As String = ""
+                    Dim sAfterTo As String = ""
+                    Dim sToPoint As String
+                    Dim sFromPoint As String
 
-                    sLocX = toArray(0)
-                    Dim k As Int32 = sLocX.Length - 1
-                    While (k >= 0) AndAlso IsNumeric(sLocX(k))
+                    sBeforeTo = toArray(0)
+                    Dim k As Int32 = sBeforeTo.Length - 1
+                    While (k >= 0) AndAlso IsNumeric(sBeforeTo(k))
                         k -= 1
                     End While
-                    sLocString2 = Microsoft.VisualBasic.Right(sLocX, sLocX.Length - k - 1)
+                    sFromPoint = Microsoft.VisualBasic.Right(sBeforeTo, sBeforeTo.Length - k - 1)
 
-                    sLocY = toArray(toArray.Length - 1)
+                    sAfterTo = toArray(toArray.Length - 1)
                     k = 0
-                    While (k < sLocY.Length) AndAlso IsNumeric(sLocY(k))
+                    While (k < sAfterTo.Length) AndAlso IsNumeric(sAfterTo(k))
                         k += 1
                     End While
-                    sLocString1 = Microsoft.VisualBasic.Left(sLocY, k)
+                    sToPoint = Microsoft.VisualBasic.Left(sAfterTo, k)
 
                     Dim pt1 As New Point3d(), pt2 As New Point3d()
-                    Dim bPt1 As Boolean = GetLocation(sLocString2, pt1)
-                    Dim bPt2 As Boolean = GetLocation(sLocString1, pt2)
+                    Dim bPt1 As Boolean = GetLocation(sFromPoint, pt1)
+                    Dim bPt2 As Boolean = GetLocation(sToPoint, pt2)
                     If bPt1 Then
                         If bPt2 Then
                             ' AngleOnPlane on the world XY plane measures counterclockwise from
                             ' +X, so the substituted value uses the same convention as the rest of
                             ' this parser.
-                            Dim sName As String = strDegrees.Replace(sLocString2 & "TO" & sLocString1, (pt1.GetVectorTo(pt2).AngleOnPlane(BelretecCOGOPalette.Util.xyz)).ToString())
+                            Dim sName As String = strDegrees.Replace(sFromPoint & "TO" & sToPoint, (pt1.GetVectorTo(pt2).AngleOnPlane(BelretecCOGOPalette.Util.xyz)).ToString())
                             If Not (sName Like "(*)") Then
                                 sName = "(" & sName & ")"
                             End If
@@ -284,10 +284,10 @@ Continuing:
     ''' indx is the precision passed to the converter. Minutes and seconds are zero-padded, so
     ''' 45d5'3" becomes 45°05'03". Any failure returns "".
     ''' </summary>
-    Public Shared Function RadianAngleToDegreeString(ByVal Decimal_Deg As Double, ByVal indx As Integer) As String
+    Public Shared Function RadianAngleToDegreeString(ByVal dRadians As Double, ByVal indx As Integer) As String
         Try
             Dim sDeg As String
-            sDeg = Converter.AngleToString(Decimal_Deg, AngularUnitFormat.DegreesMinutesSeconds, indx)
+            sDeg = Converter.AngleToString(dRadians, AngularUnitFormat.DegreesMinutesSeconds, indx)
             If String.IsNullOrEmpty(sDeg) Then
                 Return ""
             End If
@@ -421,8 +421,8 @@ Continuing:
             BelretecCOGOPalette.Util.HasUnresolvedPoint = True
             Return False
         End If
-        Dim db As Document = Application.DocumentManager.MdiActiveDocument
-        Using tr As Transaction = db.TransactionManager.StartTransaction()
+        Dim acadDoc As Document = Application.DocumentManager.MdiActiveDocument
+        Using tr As Transaction = acadDoc.TransactionManager.StartTransaction()
             Try
                 Dim pnt As CogoPoint = Nothing
                 For Each ptid As ObjectId In allIds
@@ -526,12 +526,12 @@ Continuing:
     '''''''-- Returns: true for successful
     '''''''-------------------------------------------------
     Public Shared Function PickDistance(ByRef distance As Double) As Boolean
-        Dim usringPointOptions As New PromptDistanceOptions(vbLf & My.Resources.Resources.AECCCGP_STR_SPECIFY_DISTANCE)
+        Dim userPointOptions As New PromptDistanceOptions(vbLf & My.Resources.Resources.AECCCGP_STR_SPECIFY_DISTANCE)
         ' Only2d makes the rubber-band distance ignore elevation differences.
-        usringPointOptions.Only2d = True
+        userPointOptions.Only2d = True
 
         Dim usrEd As Editor = Application.DocumentManager.MdiActiveDocument.Editor
-        Dim userDis As PromptDoubleResult = usrEd.GetDistance(usringPointOptions)
+        Dim userDis As PromptDoubleResult = usrEd.GetDistance(userPointOptions)
         If userDis.Status = PromptStatus.OK Then
             usrEd.WriteMessage(vbCrLf)
             distance = userDis.Value
@@ -547,9 +547,9 @@ Continuing:
     '''''''-- Returns: true for successful
     '''''''-------------------------------------------------
     Public Shared Function PickAngle(ByRef angle As Double) As Boolean
-        Dim usringAngleOptions As New PromptAngleOptions(vbLf & My.Resources.Resources.AECCCGP_STR_SPECIFY_DIRECTION)
+        Dim userAngleOptions As New PromptAngleOptions(vbLf & My.Resources.Resources.AECCCGP_STR_SPECIFY_DIRECTION)
         Dim usrEd As Editor = Application.DocumentManager.MdiActiveDocument.Editor
-        Dim result As PromptDoubleResult = usrEd.GetAngle(usringAngleOptions)
+        Dim result As PromptDoubleResult = usrEd.GetAngle(userAngleOptions)
         If result.Status = PromptStatus.OK Then
             usrEd.WriteMessage(vbCrLf)
             angle = result.Value
@@ -565,13 +565,13 @@ Continuing:
     '''''''-- Returns: true for successful
     '''''''-------------------------------------------------
     Public Shared Function PickBearingAndDistance(ByVal lastPt As Point3d, ByRef dAng As Double, ByRef dDist As Double) As Boolean
-        Dim usringPointOptions As New PromptPointOptions(vbCrLf & My.Resources.Resources.AECCCGP_STR_PICK_BEARING_DISTANCE)
-        usringPointOptions.BasePoint = lastPt
-        usringPointOptions.UseBasePoint = True
+        Dim userPointOptions As New PromptPointOptions(vbCrLf & My.Resources.Resources.AECCCGP_STR_PICK_BEARING_DISTANCE)
+        userPointOptions.BasePoint = lastPt
+        userPointOptions.UseBasePoint = True
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim usrEd As Editor = doc.Editor
 
-        Dim usrPt As PromptPointResult = usrEd.GetPoint(usringPointOptions)
+        Dim usrPt As PromptPointResult = usrEd.GetPoint(userPointOptions)
         If usrPt.Status <> PromptStatus.OK Then
             Return False
         Else
@@ -740,7 +740,7 @@ Continuing:
                 Dim strUnit As String = dis.Substring(xx - 1)
                 Dim rawDis As String = dis.Substring(0, xx - 1)
                 If IsNumeric(rawDis) Then
-                    Dim iDouble As Double = CDbl(rawDis)
+                    Dim dValue As Double = CDbl(rawDis)
                     Dim uValue As UnitsValue = GetUnitsValueFromLinearUnitType(ambientDis.Distance.Unit.Value)
                     If UCase(strUnit) = "M" Then
                         Dim iconvertFactor As Double = UnitsConverter.GetConversionFactor(Autodesk.AutoCAD.DatabaseServices.UnitsValue.Meters, uValue)
@@ -749,15 +749,14 @@ Continuing:
                         If unitZone.ImperialToMetricConversion = ImperialToMetricConversionType.UsSurveyFoot AndAlso uValue = UnitsValue.Feet Then
                             iconvertFactor = 3.2808333333333333
                         End If
-                        Dim R1 As Double = iDouble * iconvertFactor
-                        dblDistance = R1
+                        dblDistance = dValue * iconvertFactor
                         Return True
                     ElseIf strUnit = "'" Then
                         Dim iconvertFactor As Double = UnitsConverter.GetConversionFactor(Autodesk.AutoCAD.DatabaseServices.UnitsValue.Feet, uValue)
                         If unitZone.ImperialToMetricConversion = ImperialToMetricConversionType.UsSurveyFoot AndAlso uValue = UnitsValue.Meters Then
                             iconvertFactor = 0.3048006096012192
                         End If
-                        Dim R1 As Double = iDouble * iconvertFactor
+                        Dim R1 As Double = dValue * iconvertFactor
                         'Here, We try to conver any units to internal units, display the units according to Format Units in 3 digits
                         dblDistance = Math.Round(R1, 3)
                         Return True
@@ -795,33 +794,33 @@ Continuing:
                     GoTo _False_
                 End If
 
-                Dim sLocX As String = ""
-                Dim sLocY As String = ""
-                Dim sLocString1 As String
-                Dim sLocString2 As String
+                Dim sBeforeTo As String = ""
+                Dim sAfterTo As String = ""
+                Dim sToPoint As String
+                Dim sFromPoint As String
 
-                sLocX = toArray(0)
-                Dim k As Int32 = sLocX.Length - 1
-                While (k >= 0) AndAlso IsNumeric(sLocX(k))
+                sBeforeTo = toArray(0)
+                Dim k As Int32 = sBeforeTo.Length - 1
+                While (k >= 0) AndAlso IsNumeric(sBeforeTo(k))
                     k -= 1
                 End While
-                sLocString2 = Microsoft.VisualBasic.Right(sLocX, sLocX.Length - k - 1)
+                sFromPoint = Microsoft.VisualBasic.Right(sBeforeTo, sBeforeTo.Length - k - 1)
 
-                sLocY = toArray(toArray.Length - 1)
+                sAfterTo = toArray(toArray.Length - 1)
                 k = 0
-                While (k < sLocY.Length) AndAlso IsNumeric(sLocY(k))
+                While (k < sAfterTo.Length) AndAlso IsNumeric(sAfterTo(k))
                     k += 1
                 End While
-                sLocString1 = Microsoft.VisualBasic.Left(sLocY, k)
+                sToPoint = Microsoft.VisualBasic.Left(sAfterTo, k)
 
                 Dim pt1 As New Point3d(), pt2 As New Point3d()
-                Dim bPt1 As Boolean = GetLocation(sLocString2, pt1)
-                Dim bPt2 As Boolean = GetLocation(sLocString1, pt2)
+                Dim bPt1 As Boolean = GetLocation(sFromPoint, pt1)
+                Dim bPt2 As Boolean = GetLocation(sToPoint, pt2)
                 If bPt1 Then
                     If bPt2 Then
                         Dim p1 As Point2d = pt1.Convert2d(BelretecCOGOPalette.Util.xyz)
                         Dim p2 As Point2d = pt2.Convert2d(BelretecCOGOPalette.Util.xyz)
-                        Dim sName As String = strCurDistance.Replace(sLocString2 & "TO" & sLocString1, (p1.GetDistanceTo(p2)).ToString())
+                        Dim sName As String = strCurDistance.Replace(sFromPoint & "TO" & sToPoint, (p1.GetDistanceTo(p2)).ToString())
                         If Not (sName Like "(*)") Then
                             sName = "(" & sName & ")"
                         End If
