@@ -38,7 +38,7 @@ namespace c3d_switchtable
         /// The dialog is modal, so the command returns only after it is closed.
         /// </summary>
         [CommandMethod("c3d_switchtable")]
-        public static void at1()
+        public static void SwitchTable()
         {
             using (CreateTable form = new CreateTable())
             {
