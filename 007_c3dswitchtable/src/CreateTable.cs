@@ -66,7 +66,7 @@ namespace c3d_switchtable
             toolTip1.SetToolTip(btnColor, Ylib.getMsg(22, 52148)); // Select colour...
 
             Functions.RefreshTableList(comboBoxPreset);
-            Functions.RefreshCombo2(comboBoxAlignment);
+            Functions.RefreshAlignmentList(comboBoxAlignment);
             foreach (short c in Commands.colors)
             {
                 comboBoxColor.Items.Add(ColorName(c));

@@ -800,7 +800,7 @@ namespace c3d_switchtable
             }
         }
 
-        internal static void RefreshCombo2(ComboBox cb)
+        internal static void RefreshAlignmentList(ComboBox cb)
         {
             string package = "";
             List<string> axisNames = new List<string>();
