@@ -262,13 +262,13 @@ namespace c3d_switchtable
         }
 
         /// <summary>
-        /// Builds a turnout table and appends it to model space. ii chooses the source of turnouts:
+        /// Builds a turnout table and appends it to model space. tableType chooses the source of turnouts:
         /// 1 means every tagged turnout in the drawing, 2 means only those whose C3D_TO_MAIN_AXIS
-        /// equals myax, and 3 means the ids passed in toids. When inspt is null, the user is asked
+        /// equals alignmentName, and 3 means the ids passed in toids. When inspt is null, the user is asked
         /// for the insertion point, and a cancelled prompt draws nothing. The settings are stored on
         /// the new table as SWTABLE_* xdata so that UpdateTable can rebuild it.
         /// </summary>
-        internal static void DrawTable(string preset, double rowHeight, double textHeight, string color, int ii, string myax, ref ObjectIdCollection toids, object inspt = null)
+        internal static void DrawTable(string preset, double rowHeight, double textHeight, string color, int tableType, string alignmentName, ref ObjectIdCollection toids, object inspt = null)
         {
             Document dwgDoc = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument;
             ObjectIdCollection oids = new ObjectIdCollection();
@@ -294,7 +294,7 @@ namespace c3d_switchtable
                 //-------------------------------------------------------------------------------------
 
                 // Select turnouts
-                if (ii == 1 || ii == 2)
+                if (tableType == 1 || tableType == 2)
                 {
                     TypedValue[] filterlist = new TypedValue[2] { new TypedValue((int)DxfCode.ExtendedDataRegAppName, "C3D_TURNOUT"),
                                                                   new TypedValue((int)DxfCode.ExtendedDataRegAppName, "C3D_TO_MAIN_AXIS")};
@@ -311,11 +311,11 @@ namespace c3d_switchtable
                             // entities that merely carry the name.
                             if (XData.GetData("C3D_TURNOUT", id, (short)DxfCode.ExtendedDataInteger32) != null)
                             {
-                                if (ii != 2)
+                                if (tableType != 2)
                                 {
                                     oids.Add(id);
                                 }
-                                else if (myax == XData.GetData("C3D_TO_MAIN_AXIS", id, (short)DxfCode.ExtendedDataAsciiString).ToString())
+                                else if (alignmentName == XData.GetData("C3D_TO_MAIN_AXIS", id, (short)DxfCode.ExtendedDataAsciiString).ToString())
                                 {
                                     oids.Add(id);
                                 }
@@ -323,7 +323,7 @@ namespace c3d_switchtable
                         }
                     }
                 }
-                else if (ii == 3)
+                else if (tableType == 3)
                 {
                     for(int i=0; i<toids.Count; i++)
                     {
@@ -671,8 +671,8 @@ namespace c3d_switchtable
                             XData.SetData(newTable, "SWTABLE_ROWHEIGHT", rowHeight, (short)DxfCode.ExtendedDataReal);
                             XData.SetData(newTable, "SWTABLE_TEXTHEIGHT", textHeight, (short)DxfCode.ExtendedDataReal);
                             XData.SetData(newTable, "SWTABLE_COLOR", color, (short)DxfCode.ExtendedDataAsciiString);
-                            XData.SetData(newTable, "SWTABLE_TYPE", ii, (short)DxfCode.ExtendedDataInteger32);
-                            XData.SetData(newTable, "SWTABLE_MYAX", myax, (short)DxfCode.ExtendedDataAsciiString);
+                            XData.SetData(newTable, "SWTABLE_TYPE", tableType, (short)DxfCode.ExtendedDataInteger32);
+                            XData.SetData(newTable, "SWTABLE_MYAX", alignmentName, (short)DxfCode.ExtendedDataAsciiString);
 
                             // Handles are joined with ';' and the trailing separator is then
                             // removed. For example, handles 2A and 3F give "2A;3F". Only type 3
