@@ -272,7 +272,7 @@ namespace c3d_switchtable
         {
             Document dwgDoc = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument;
             ObjectIdCollection oids = new ObjectIdCollection();
-            string suffix = "";
+            string handles = "";
 
             PromptPointOptions ppo = null;
 
@@ -678,11 +678,11 @@ namespace c3d_switchtable
                             // removed. For example, handles 2A and 3F give "2A;3F". Only type 3
                             // tables pass toids, so for the other types SWTABLE_IDS is not
                             // written.
-                            foreach (ObjectId asd in toids)
-                                suffix = suffix + asd.Handle.ToString() + ";";
+                            foreach (ObjectId turnoutId in toids)
+                                handles = handles + turnoutId.Handle.ToString() + ";";
 
-                                if (suffix.Length > 0) suffix = suffix.Remove(suffix.Length - 1);
-                            if (suffix.Length > 0) XData.SetData(newTable, "SWTABLE_IDS", suffix, (short)DxfCode.ExtendedDataAsciiString);
+                                if (handles.Length > 0) handles = handles.Remove(handles.Length - 1);
+                            if (handles.Length > 0) XData.SetData(newTable, "SWTABLE_IDS", handles, (short)DxfCode.ExtendedDataAsciiString);
                         }
                     }
                 }
@@ -762,12 +762,12 @@ namespace c3d_switchtable
                                         // erased, are skipped, so the rebuilt table lists only the
                                         // turnouts that can still be found.
                                         string[] hds = ((string)stoids).Split(';');
-                                        foreach (var asd in hds)
+                                        foreach (var handleText in hds)
                                         {
                                             Handle h;
                                             try
                                             {
-                                                h = new Handle(long.Parse(asd, System.Globalization.NumberStyles.AllowHexSpecifier));
+                                                h = new Handle(long.Parse(handleText, System.Globalization.NumberStyles.AllowHexSpecifier));
                                                 id = Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase.GetObjectId(false, h, 0);
                                                 if (!id.IsErased) oids.Add(id);
                                             }
@@ -805,9 +805,9 @@ namespace c3d_switchtable
             string package = "";
             List<string> axisNames = new List<string>();
             GetAllAxis(ref axisNames, package);
-            foreach (var asd in axisNames)
+            foreach (var name in axisNames)
             {
-                cb.Items.Add(asd);
+                cb.Items.Add(name);
             }
             if (axisNames.Count > 0) cb.SelectedIndex = 0;
         }
