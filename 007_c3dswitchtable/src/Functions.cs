@@ -439,28 +439,28 @@ namespace c3d_switchtable
                                     }
                                     else if (key == titles[3])// "A"
                                     {
-                                        var jj = XData.GetData("C3D_TO_A", id, (short)DxfCode.ExtendedDataReal);
-                                        if (jj != null) acTable.Cells[row, col].Value = RoundStr((double)jj, dec);
+                                        var value = XData.GetData("C3D_TO_A", id, (short)DxfCode.ExtendedDataReal);
+                                        if (value != null) acTable.Cells[row, col].Value = RoundStr((double)value, dec);
                                     }
                                     else if (key == titles[4])// "B"
                                     {
-                                        var jj = XData.GetData("C3D_TO_B", id, (short)DxfCode.ExtendedDataReal);
-                                        if (jj != null) acTable.Cells[row, col].Value = RoundStr((double)jj, dec);
+                                        var value = XData.GetData("C3D_TO_B", id, (short)DxfCode.ExtendedDataReal);
+                                        if (value != null) acTable.Cells[row, col].Value = RoundStr((double)value, dec);
                                     }
                                     else if (key == titles[5])// "C"
                                     {
-                                        var jj = XData.GetData("C3D_TO_C", id, (short)DxfCode.ExtendedDataReal);
-                                        if (jj != null) acTable.Cells[row, col].Value = RoundStr((double)jj, dec);
+                                        var value = XData.GetData("C3D_TO_C", id, (short)DxfCode.ExtendedDataReal);
+                                        if (value != null) acTable.Cells[row, col].Value = RoundStr((double)value, dec);
                                     }
                                     else if (key == titles[6])// "D"
                                     {
-                                        var jj = XData.GetData("C3D_TO_D", id, (short)DxfCode.ExtendedDataReal);
-                                        if (jj != null) acTable.Cells[row, col].Value = RoundStr((double)jj, dec);
+                                        var value = XData.GetData("C3D_TO_D", id, (short)DxfCode.ExtendedDataReal);
+                                        if (value != null) acTable.Cells[row, col].Value = RoundStr((double)value, dec);
                                     }
                                     else if (key == titles[7])// "S"
                                     {
-                                        var jj = XData.GetData("C3D_TO_S", id, (short)DxfCode.ExtendedDataReal);
-                                        if (jj != null) acTable.Cells[row, col].Value = RoundStr((double)jj, dec);
+                                        var value = XData.GetData("C3D_TO_S", id, (short)DxfCode.ExtendedDataReal);
+                                        if (value != null) acTable.Cells[row, col].Value = RoundStr((double)value, dec);
                                     }
                                     else if (key == titles[8])// "Ins pt"
                                     {
