@@ -134,7 +134,7 @@ namespace c3d_switchtable
         public static ObjectId GetAlignmentId(string name)
         {
             CivilDocument civilDoc = CivilApplication.ActiveDocument;
-            ObjectId row = ObjectId.Null;
+            ObjectId alignmentId = ObjectId.Null;
             Document dwgDoc = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument;
             Database dwgDb = dwgDoc.Database;
 
@@ -150,7 +150,7 @@ namespace c3d_switchtable
                         Alignment obj = trans.GetObject(id, OpenMode.ForRead) as Alignment;
                         if (obj != null && name == obj.Name)
                         {
-                            row = id;
+                            alignmentId = id;
                             break;
                         }
                     }
@@ -158,7 +158,7 @@ namespace c3d_switchtable
                     trans.Commit();
                 }
             }
-            return row;
+            return alignmentId;
         }
 
         /// <summary>
