@@ -501,15 +501,15 @@ namespace c3d_switchtable
                                     else if (key == titles[14])// "Customer"
                                     {
                                         ObjectId alId = ObjectId.Null;
-                                        object customer = XData.GetData("C3D_TO_AXIS_NAME", id, (short)DxfCode.ExtendedDataAsciiString);
-                                        if (customer == null) customer = XData.GetData("C3D_TO_AXIS_NAME1", id, (short)DxfCode.ExtendedDataAsciiString);
+                                        object axisHandle = XData.GetData("C3D_TO_AXIS_NAME", id, (short)DxfCode.ExtendedDataAsciiString);
+                                        if (axisHandle == null) axisHandle = XData.GetData("C3D_TO_AXIS_NAME1", id, (short)DxfCode.ExtendedDataAsciiString);
                                         try
                                         {
                                             // Stored as a hexadecimal handle string, with
                                             // C3D_TO_AXIS_NAME1 used when C3D_TO_AXIS_NAME is
                                             // absent. A parse or lookup failure is swallowed, so
                                             // alId stays Null and the cell is left empty.
-                                            Handle h = new Handle(long.Parse(customer.ToString(), System.Globalization.NumberStyles.AllowHexSpecifier));
+                                            Handle h = new Handle(long.Parse(axisHandle.ToString(), System.Globalization.NumberStyles.AllowHexSpecifier));
                                             alId = Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase.GetObjectId(false, h, 0);
                                         }
                                         catch { }
@@ -574,10 +574,10 @@ namespace c3d_switchtable
                                     else if (key == titles[19])// "Mini arc radios axis"
                                     {
                                         ObjectId alId = ObjectId.Null;
-                                        object customer = XData.GetData("C3D_TO_AXIS_NAME2", id, (short)DxfCode.ExtendedDataAsciiString);
+                                        object axisHandle = XData.GetData("C3D_TO_AXIS_NAME2", id, (short)DxfCode.ExtendedDataAsciiString);
                                         try
                                         {
-                                            Handle h = new Handle(long.Parse(customer.ToString(), System.Globalization.NumberStyles.AllowHexSpecifier));
+                                            Handle h = new Handle(long.Parse(axisHandle.ToString(), System.Globalization.NumberStyles.AllowHexSpecifier));
                                             alId = Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase.GetObjectId(false, h, 0);
                                         }
                                         catch { }
