@@ -469,7 +469,7 @@ namespace c3d_switchtable
                                         // point gives the insertion point, the end point gives the
                                         // outer point, and their average gives the middle.
                                         Line rEnt = (Line)tr.GetObject(id, OpenMode.ForRead);
-                                        acTable.Cells[row, col].Value = RoundStr(rEnt.StartPoint.X, 3) + " " + RoundStr(rEnt.StartPoint.Y, dec);
+                                        acTable.Cells[row, col].Value = RoundStr(rEnt.StartPoint.X, dec) + " " + RoundStr(rEnt.StartPoint.Y, dec);
                                         tr.Commit();
                                      }
                                     else if (key == titles[9])// "Ins pt mid"
@@ -483,7 +483,7 @@ namespace c3d_switchtable
                                     {
                                         tr = dwgDb.TransactionManager.StartOpenCloseTransaction();
                                         Line rEnt = (Line)tr.GetObject(id, OpenMode.ForRead);
-                                        acTable.Cells[row, col].Value = RoundStr(rEnt.EndPoint.X, 3) + " " + RoundStr(rEnt.EndPoint.Y, dec);
+                                        acTable.Cells[row, col].Value = RoundStr(rEnt.EndPoint.X, dec) + " " + RoundStr(rEnt.EndPoint.Y, dec);
                                         tr.Commit();
                                     }
                                     else if (key == titles[11])// "Rail type"
@@ -564,12 +564,12 @@ namespace c3d_switchtable
                                                 tr.Commit();
                                             }
                                         }
-                                        acTable.Cells[row, col].Value = RoundStr(spd, 3);
+                                        acTable.Cells[row, col].Value = RoundStr(spd, dec);
                                     }
                                     else if (key == titles[18])// "Speed V"
                                     {
                                         var spd = XData.GetData("C3D_TO_V", id, (short)DxfCode.ExtendedDataReal);
-                                        if (spd != null) acTable.Cells[row, col].Value = RoundStr((double)spd, 3);
+                                        if (spd != null) acTable.Cells[row, col].Value = RoundStr((double)spd, dec);
                                     }
                                     else if (key == titles[19])// "Mini arc radios axis"
                                     {
@@ -597,7 +597,7 @@ namespace c3d_switchtable
                                         if (axi != null)
                                         {
                                             var spd = XData.GetData("C3D_TO_V", id, (short)DxfCode.ExtendedDataReal);
-                                            if (spd != null) acTable.Cells[row, col].Value = RoundStr((double)spd, 3);
+                                            if (spd != null) acTable.Cells[row, col].Value = RoundStr((double)spd, dec);
                                         }
                                     }
                                     acTable.Cells[row, col].TextHeight = textHeight;
