@@ -647,7 +647,7 @@ namespace c3d_switchtable
                                     tr.Dispose();
                                     return;
                                 }
-                                acTable.Position = (Point3d)ppr.Value;
+                                acTable.Position = ppr.Value;
                             }
                             else
                             {
