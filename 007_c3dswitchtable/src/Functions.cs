@@ -571,7 +571,7 @@ namespace c3d_switchtable
                                         var spd = XData.GetData("C3D_TO_V", id, (short)DxfCode.ExtendedDataReal);
                                         if (spd != null) acTable.Cells[row, col].Value = RoundStr((double)spd, dec);
                                     }
-                                    else if (key == titles[19])// "Mini arc radios axis"
+                                    else if (key == titles[19])// "Mini arc radius axis"
                                     {
                                         ObjectId alId = ObjectId.Null;
                                         object axisHandle = XData.GetData("C3D_TO_AXIS_NAME2", id, (short)DxfCode.ExtendedDataAsciiString);
@@ -591,7 +591,7 @@ namespace c3d_switchtable
                                             }
                                         }
                                     }
-                                    else if (key == titles[20])// "Mini arc radial V"
+                                    else if (key == titles[20])// "Mini arc radius V"
                                     {
                                         var axi = XData.GetData("C3D_TO_AXIS_NAME2", id, (short)DxfCode.ExtendedDataAsciiString);
                                         if (axi != null)
