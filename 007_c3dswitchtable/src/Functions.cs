@@ -719,42 +719,42 @@ namespace c3d_switchtable
                     if (acSSPrompt.Value != null)
                     {
                         ObjectId[] eIds = acSSPrompt.Value.GetObjectIds();
-                        foreach (ObjectId id2 in eIds)
+                        foreach (ObjectId tableId in eIds)
                         {
                             oids.Clear();
 
-                            object preset = XData.GetData("SWTABLE_PRESET", id2, (short)DxfCode.ExtendedDataAsciiString);
-                            object rheight = XData.GetData("SWTABLE_ROWHEIGHT", id2, (short)DxfCode.ExtendedDataReal);
-                            object theight = XData.GetData("SWTABLE_TEXTHEIGHT", id2, (short)DxfCode.ExtendedDataReal);
-                            object scolor = XData.GetData("SWTABLE_COLOR", id2, (short)DxfCode.ExtendedDataAsciiString);
-                            object stype = XData.GetData("SWTABLE_TYPE", id2, (short)DxfCode.ExtendedDataInteger32);
-                            object smyax = XData.GetData("SWTABLE_MYAX", id2, (short)DxfCode.ExtendedDataAsciiString);
+                            object preset = XData.GetData("SWTABLE_PRESET", tableId, (short)DxfCode.ExtendedDataAsciiString);
+                            object rheight = XData.GetData("SWTABLE_ROWHEIGHT", tableId, (short)DxfCode.ExtendedDataReal);
+                            object theight = XData.GetData("SWTABLE_TEXTHEIGHT", tableId, (short)DxfCode.ExtendedDataReal);
+                            object scolor = XData.GetData("SWTABLE_COLOR", tableId, (short)DxfCode.ExtendedDataAsciiString);
+                            object stype = XData.GetData("SWTABLE_TYPE", tableId, (short)DxfCode.ExtendedDataInteger32);
+                            object smyax = XData.GetData("SWTABLE_MYAX", tableId, (short)DxfCode.ExtendedDataAsciiString);
                             if (preset != null && rheight != null && theight != null && scolor != null && stype != null)
                             {
                                 if ((int)stype == 1)
                                 {
-                                    Table tid = (Table)tr.GetObject(id2, OpenMode.ForWrite);
+                                    Table oldTable = (Table)tr.GetObject(tableId, OpenMode.ForWrite);
 
                                     // The new table is placed exactly where the old one was;
                                     // the old one is erased once the new one is drawn, so a
                                     // failed redraw leaves it in place.
-                                    object inspt = tid.Position;
+                                    object inspt = oldTable.Position;
 
                                     DrawTable((string)preset, (double)rheight, (double)theight, (string)scolor, (int)stype, (string)smyax, ref oids, inspt);
-                                    tid.Erase();
+                                    oldTable.Erase();
                                 }
                                 else if ((int)stype == 2)
                                 {
-                                    Table tid = (Table)tr.GetObject(id2, OpenMode.ForWrite);
+                                    Table oldTable = (Table)tr.GetObject(tableId, OpenMode.ForWrite);
 
-                                    object inspt = tid.Position;
+                                    object inspt = oldTable.Position;
 
                                     DrawTable((string)preset, (double)rheight, (double)theight, (string)scolor, (int)stype, (string)smyax, ref oids, inspt);
-                                    tid.Erase();
+                                    oldTable.Erase();
                                 }
                                 else if ((int)stype == 3)
                                 {
-                                    object stoids = XData.GetData("SWTABLE_IDS", id2, (short)DxfCode.ExtendedDataAsciiString);
+                                    object stoids = XData.GetData("SWTABLE_IDS", tableId, (short)DxfCode.ExtendedDataAsciiString);
                                     if (stoids != null)
                                     {
                                         // Each stored handle is turned back into an id. Handles
@@ -778,12 +778,12 @@ namespace c3d_switchtable
                                         // resolved.
                                         if (hds.Length > 0)
                                         {
-                                            Table tid = (Table)tr.GetObject(id2, OpenMode.ForWrite);
+                                            Table oldTable = (Table)tr.GetObject(tableId, OpenMode.ForWrite);
 
-                                            object inspt = tid.Position;
+                                            object inspt = oldTable.Position;
 
                                             DrawTable((string)preset, (double)rheight, (double)theight, (string)scolor, (int)stype, (string)smyax, ref oids, inspt);
-                                            tid.Erase();
+                                            oldTable.Erase();
                                         }
                                     }
                                 }
