@@ -258,7 +258,7 @@ namespace c3d_switchtable
 
             // Exact type match: classes derived from Line are not treated as switch lines, and
             // only lines carrying C3D_TO_RH xdata count.
-            if (e.DBObject.GetType() == typeof(Autodesk.AutoCAD.DatabaseServices.Line) && XData.GetData("C3D_TO_RH", e.DBObject, 1040) != null && CDbReactor.m_cIsEvantBlocked == 0)
+            if (e.DBObject.GetType() == typeof(Autodesk.AutoCAD.DatabaseServices.Line) && XData.GetData("C3D_TO_RH", e.DBObject, (short)DxfCode.ExtendedDataReal) != null && CDbReactor.m_cIsEvantBlocked == 0)
             {
                 // Remove turnoutpart => update table
                 CDbReactor.m_cIsEvantBlocked = 1;
@@ -293,7 +293,7 @@ namespace c3d_switchtable
                 }
                 CDbReactor.m_cIsEvantBlocked = 0;
             }
-            else if (e.DBObject.GetType() == typeof(Autodesk.AutoCAD.DatabaseServices.Line) && XData.GetData("C3D_TO_RH", e.DBObject, 1040) != null && CDbReactor.m_cIsEvantBlocked == 0)
+            else if (e.DBObject.GetType() == typeof(Autodesk.AutoCAD.DatabaseServices.Line) && XData.GetData("C3D_TO_RH", e.DBObject, (short)DxfCode.ExtendedDataReal) != null && CDbReactor.m_cIsEvantBlocked == 0)
             {
                 Functions.UpdateTable();
             }
