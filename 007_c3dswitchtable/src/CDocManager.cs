@@ -42,7 +42,7 @@ namespace c3d_switchtable
         /// handlers. It is set during saves, after a VERSIONGUID change, and around an update, so
         /// that the changes the update makes itself are not handled again.
         /// </summary>
-        public static int m_cIsEvantBlocked;
+        public static int m_cIsEventBlocked;
 
 
         /// <summary>
@@ -258,14 +258,14 @@ namespace c3d_switchtable
 
             // Exact type match: classes derived from Line are not treated as switch lines, and
             // only lines carrying C3D_TO_RH xdata count.
-            if (e.DBObject.GetType() == typeof(Autodesk.AutoCAD.DatabaseServices.Line) && XData.GetData("C3D_TO_RH", e.DBObject, (short)DxfCode.ExtendedDataReal) != null && CDbReactor.m_cIsEvantBlocked == 0)
+            if (e.DBObject.GetType() == typeof(Autodesk.AutoCAD.DatabaseServices.Line) && XData.GetData("C3D_TO_RH", e.DBObject, (short)DxfCode.ExtendedDataReal) != null && CDbReactor.m_cIsEventBlocked == 0)
             {
                 // Remove turnoutpart => update table
-                CDbReactor.m_cIsEvantBlocked = 1;
+                CDbReactor.m_cIsEventBlocked = 1;
                 // The flag is raised before the update so that objects changed by the table update
                 // do not re-enter these handlers.
                 Functions.UpdateTable();
-                CDbReactor.m_cIsEvantBlocked = 0;
+                CDbReactor.m_cIsEventBlocked = 0;
 
             }
 
@@ -277,11 +277,11 @@ namespace c3d_switchtable
 
             if (e.DBObject.IsUndoing) return; // don't do anything if we are in a Undo-Redo
 
-            if (e.DBObject.GetType() == typeof(Autodesk.Civil.DatabaseServices.Alignment) && CDbReactor.m_cIsEvantBlocked == 0)
+            if (e.DBObject.GetType() == typeof(Autodesk.Civil.DatabaseServices.Alignment) && CDbReactor.m_cIsEventBlocked == 0)
             {
                 // Muted before the native call because it edits the dependent switches, and those
                 // edits would otherwise raise ObjectModified again in the middle of this handler.
-                CDbReactor.m_cIsEvantBlocked = 1;
+                CDbReactor.m_cIsEventBlocked = 1;
                 // The alignment is passed by its handle as a string, with 0 for erase; the return
                 // value is used as the count of switches changed.
                 int UpdateCount = UpdateTurnOuts(e.DBObject.Handle.ToString(), 0);
@@ -291,9 +291,9 @@ namespace c3d_switchtable
                 {
                     Functions.UpdateTable();
                 }
-                CDbReactor.m_cIsEvantBlocked = 0;
+                CDbReactor.m_cIsEventBlocked = 0;
             }
-            else if (e.DBObject.GetType() == typeof(Autodesk.AutoCAD.DatabaseServices.Line) && XData.GetData("C3D_TO_RH", e.DBObject, (short)DxfCode.ExtendedDataReal) != null && CDbReactor.m_cIsEvantBlocked == 0)
+            else if (e.DBObject.GetType() == typeof(Autodesk.AutoCAD.DatabaseServices.Line) && XData.GetData("C3D_TO_RH", e.DBObject, (short)DxfCode.ExtendedDataReal) != null && CDbReactor.m_cIsEventBlocked == 0)
             {
                 Functions.UpdateTable();
             }
@@ -304,18 +304,18 @@ namespace c3d_switchtable
         private void callback_AbortSave(object sender, EventArgs e)
         {
             // A cancelled save ends the mute the same way a completed one does.
-            CDbReactor.m_cIsEvantBlocked = 0;
+            CDbReactor.m_cIsEventBlocked = 0;
         }
 
         private void callback_BeginSave(object sender, DatabaseIOEventArgs e)
         {
             // Saving writes objects, so the handlers stay muted until SaveComplete or AbortSave.
-            CDbReactor.m_cIsEvantBlocked = 1;
+            CDbReactor.m_cIsEventBlocked = 1;
         }
 
         private void callback_SaveComplete(object sender, DatabaseIOEventArgs e)
         {
-            CDbReactor.m_cIsEvantBlocked = 0;
+            CDbReactor.m_cIsEventBlocked = 0;
         }
 
         private void callback_SystemVariableChanged(object sender, SystemVariableChangedEventArgs e)
@@ -326,7 +326,7 @@ namespace c3d_switchtable
             //(To detect, if an alignment was modified, we cannot capture the undo-event)
             if (e.Name.ToUpper() == "VERSIONGUID")
             {
-                CDbReactor.m_cIsEvantBlocked = 1;
+                CDbReactor.m_cIsEventBlocked = 1;
             }
         }
 

@@ -83,7 +83,7 @@ namespace c3d_switchtable
 
         private void callback_CommandEnded(object sender, CommandEventArgs e)
         {
-            CDbReactor.m_cIsEvantBlocked = 0;
+            CDbReactor.m_cIsEventBlocked = 0;
         }
     }
 }
