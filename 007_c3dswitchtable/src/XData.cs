@@ -116,13 +116,13 @@ namespace c3d_switchtable
             using (transaction)            {
                 DBObject ent = transaction.GetObject(objId, OpenMode.ForRead);
                 if (type == (short)DxfCode.ExtendedDataReal )                {
-                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue((int)type, (double)value));
+                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue(type, (double)value));
                 }else if(type == (short)DxfCode.ExtendedDataInteger32 ){
-                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName),new TypedValue((int)type, (int)value));
+                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName),new TypedValue(type, (int)value));
                 }else if (type == (short)DxfCode.ExtendedDataAsciiString)                {
-                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue((int)type, (string)value));
+                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue(type, (string)value));
                 }else if (type == (short)DxfCode.ExtendedDataInteger16)                {
-                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue((int)type, (short)value));
+                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue(type, (short)value));
                 }                
                 // The application name must be registered in the table before data under that name
                 // is attached to the object.
