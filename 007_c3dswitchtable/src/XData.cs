@@ -60,11 +60,10 @@ namespace c3d_switchtable
             // A null object, missing application data, or a type code that matches none of the
             // four supported codes all give null.
             object retObj = null;
-            DBObject dbObj = entity;
-            if (dbObj != null)
+            if (entity != null)
             {
                 // Get the application's extended data for this entity
-                ResultBuffer rb = dbObj.GetXDataForApplication(EEDName);
+                ResultBuffer rb = entity.GetXDataForApplication(EEDName);
                 if (rb != null)
                 {
                     TypedValue[] tvArr = rb.AsArray();
