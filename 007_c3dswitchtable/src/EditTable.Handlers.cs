@@ -15,28 +15,28 @@ namespace c3d_switchtable
             Text = Ylib.getMsg(22, 52110); // Management of switch tables
             groupBox1.Text = Ylib.getMsg(22, 52111); // Switch table
             btnSave.Text = Ylib.getMsg(22, 52150); // Save switch table
-            btnRename.Text = Ylib.getMsg(22, 52151); // Rename switch
+            btnRename.Text = Ylib.getMsg(22, 52151); // Rename
 
             // fill list box with attributes
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52120)); // State
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52121)); // Marker Alarm
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52122)); // Reqeated Commands
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52123)); // Blocked for Maintenance
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52124)); // Preheating
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52125)); // Heating
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52126)); // User-local mode
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52127)); // Failure
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52128)); // Obstructed
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52129)); // Main Obstruction
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52130)); // Protection Obstruction 1
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52131)); // Protection Obstruction 2
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52132)); // Motor 1
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52133)); // Motor 2
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52137)); // Motor 3
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52134)); // NLT
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52138)); // Tongue Point
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52139)); // Tongue Stock Rail
-            listBoxAll.Items.Add(Ylib.getMsg(22, 52140)); // Run for Setup
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52120)); // Index
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52121)); // Station
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52122)); // Name
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52123)); // A
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52124)); // B
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52125)); // C
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52126)); // D
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52127)); // S
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52128)); // Ins pt
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52129)); // Ins pt mid
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52130)); // Outs pt
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52131)); // Rail type
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52132)); // Description
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52133)); // Main axis
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52137)); // Axis speed value
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52134)); // Customer
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52138)); // Speed V
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52139)); // Mini arc radius axis
+            listBoxAll.Items.Add(Ylib.getMsg(22, 52140)); // Mini arc radius V
 
             Functions.RefreshTableList(comboBoxList);
             // Selecting the preset table fires comboBoxList_SelectedIndexChanged, which loads
