@@ -71,11 +71,11 @@ namespace c3d_switchtable
 
                 if (!found)
                 {
-                    Pair irlEntryData = new Pair("", "", "");
-                    irlEntryData.name = obj.ToString();
-                    irlEntryData.newName = obj.ToString();
-                    irlEntryData.data = "";
-                    attrList.AddLast(irlEntryData);
+                    Pair entry = new Pair("", "", "");
+                    entry.name = obj.ToString();
+                    entry.newName = obj.ToString();
+                    entry.data = "";
+                    attrList.AddLast(entry);
                 }
             }
 
@@ -246,8 +246,8 @@ namespace c3d_switchtable
                 {
                     string name = table.ChildNodes[i].Attributes["name"].Value;
                     string newName = table.ChildNodes[i].Attributes["proxyName"].Value;
-                    Pair irlEntryData = new Pair(name, newName, "");
-                    attrList.AddLast(irlEntryData);
+                    Pair entry = new Pair(name, newName, "");
+                    attrList.AddLast(entry);
                 }
 
                 RefreshList();
