@@ -134,7 +134,7 @@ namespace c3d_switchtable
         public static ObjectId GetAlignmentId(string name)
         {
             CivilDocument civilDoc = CivilApplication.ActiveDocument;
-            ObjectId row = ObjectId.Null;
+            ObjectId alignmentId = ObjectId.Null;
             Document dwgDoc = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument;
             Database dwgDb = dwgDoc.Database;
 
@@ -150,7 +150,7 @@ namespace c3d_switchtable
                         Alignment obj = trans.GetObject(id, OpenMode.ForRead) as Alignment;
                         if (obj != null && name == obj.Name)
                         {
-                            row = id;
+                            alignmentId = id;
                             break;
                         }
                     }
@@ -158,7 +158,7 @@ namespace c3d_switchtable
                     trans.Commit();
                 }
             }
-            return row;
+            return alignmentId;
         }
 
         /// <summary>
@@ -262,17 +262,17 @@ namespace c3d_switchtable
         }
 
         /// <summary>
-        /// Builds a turnout table and appends it to model space. ii chooses the source of turnouts:
+        /// Builds a turnout table and appends it to model space. tableType chooses the source of turnouts:
         /// 1 means every tagged turnout in the drawing, 2 means only those whose C3D_TO_MAIN_AXIS
-        /// equals myax, and 3 means the ids passed in toids. When inspt is null, the user is asked
+        /// equals alignmentName, and 3 means the ids passed in toids. When inspt is null, the user is asked
         /// for the insertion point, and a cancelled prompt draws nothing. The settings are stored on
         /// the new table as SWTABLE_* xdata so that UpdateTable can rebuild it.
         /// </summary>
-        internal static void DrawTable(string preset, double rowHeight, double textHeight, string color, int ii, string myax, ref ObjectIdCollection toids, object inspt = null)
+        internal static void DrawTable(string preset, double rowHeight, double textHeight, string color, int tableType, string alignmentName, ref ObjectIdCollection toids, object inspt = null)
         {
             Document dwgDoc = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument;
             ObjectIdCollection oids = new ObjectIdCollection();
-            string suffix = "";
+            string handles = "";
 
             PromptPointOptions ppo = null;
 
@@ -294,7 +294,7 @@ namespace c3d_switchtable
                 //-------------------------------------------------------------------------------------
 
                 // Select turnouts
-                if (ii == 1 || ii == 2)
+                if (tableType == 1 || tableType == 2)
                 {
                     TypedValue[] filterlist = new TypedValue[2] { new TypedValue((int)DxfCode.ExtendedDataRegAppName, "C3D_TURNOUT"),
                                                                   new TypedValue((int)DxfCode.ExtendedDataRegAppName, "C3D_TO_MAIN_AXIS")};
@@ -311,11 +311,11 @@ namespace c3d_switchtable
                             // entities that merely carry the name.
                             if (XData.GetData("C3D_TURNOUT", id, (short)DxfCode.ExtendedDataInteger32) != null)
                             {
-                                if (ii != 2)
+                                if (tableType != 2)
                                 {
                                     oids.Add(id);
                                 }
-                                else if (myax == XData.GetData("C3D_TO_MAIN_AXIS", id, (short)DxfCode.ExtendedDataAsciiString).ToString())
+                                else if (alignmentName == XData.GetData("C3D_TO_MAIN_AXIS", id, (short)DxfCode.ExtendedDataAsciiString).ToString())
                                 {
                                     oids.Add(id);
                                 }
@@ -323,7 +323,7 @@ namespace c3d_switchtable
                         }
                     }
                 }
-                else if (ii == 3)
+                else if (tableType == 3)
                 {
                     for(int i=0; i<toids.Count; i++)
                     {
@@ -439,28 +439,28 @@ namespace c3d_switchtable
                                     }
                                     else if (key == titles[3])// "A"
                                     {
-                                        var jj = XData.GetData("C3D_TO_A", id, (short)DxfCode.ExtendedDataReal);
-                                        if (jj != null) acTable.Cells[row, col].Value = RoundStr((double)jj, dec);
+                                        var value = XData.GetData("C3D_TO_A", id, (short)DxfCode.ExtendedDataReal);
+                                        if (value != null) acTable.Cells[row, col].Value = RoundStr((double)value, dec);
                                     }
                                     else if (key == titles[4])// "B"
                                     {
-                                        var jj = XData.GetData("C3D_TO_B", id, (short)DxfCode.ExtendedDataReal);
-                                        if (jj != null) acTable.Cells[row, col].Value = RoundStr((double)jj, dec);
+                                        var value = XData.GetData("C3D_TO_B", id, (short)DxfCode.ExtendedDataReal);
+                                        if (value != null) acTable.Cells[row, col].Value = RoundStr((double)value, dec);
                                     }
                                     else if (key == titles[5])// "C"
                                     {
-                                        var jj = XData.GetData("C3D_TO_C", id, (short)DxfCode.ExtendedDataReal);
-                                        if (jj != null) acTable.Cells[row, col].Value = RoundStr((double)jj, dec);
+                                        var value = XData.GetData("C3D_TO_C", id, (short)DxfCode.ExtendedDataReal);
+                                        if (value != null) acTable.Cells[row, col].Value = RoundStr((double)value, dec);
                                     }
                                     else if (key == titles[6])// "D"
                                     {
-                                        var jj = XData.GetData("C3D_TO_D", id, (short)DxfCode.ExtendedDataReal);
-                                        if (jj != null) acTable.Cells[row, col].Value = RoundStr((double)jj, dec);
+                                        var value = XData.GetData("C3D_TO_D", id, (short)DxfCode.ExtendedDataReal);
+                                        if (value != null) acTable.Cells[row, col].Value = RoundStr((double)value, dec);
                                     }
                                     else if (key == titles[7])// "S"
                                     {
-                                        var jj = XData.GetData("C3D_TO_S", id, (short)DxfCode.ExtendedDataReal);
-                                        if (jj != null) acTable.Cells[row, col].Value = RoundStr((double)jj, dec);
+                                        var value = XData.GetData("C3D_TO_S", id, (short)DxfCode.ExtendedDataReal);
+                                        if (value != null) acTable.Cells[row, col].Value = RoundStr((double)value, dec);
                                     }
                                     else if (key == titles[8])// "Ins pt"
                                     {
@@ -469,7 +469,7 @@ namespace c3d_switchtable
                                         // point gives the insertion point, the end point gives the
                                         // outer point, and their average gives the middle.
                                         Line rEnt = (Line)tr.GetObject(id, OpenMode.ForRead);
-                                        acTable.Cells[row, col].Value = RoundStr(rEnt.StartPoint.X, 3) + " " + RoundStr(rEnt.StartPoint.Y, dec);
+                                        acTable.Cells[row, col].Value = RoundStr(rEnt.StartPoint.X, dec) + " " + RoundStr(rEnt.StartPoint.Y, dec);
                                         tr.Commit();
                                      }
                                     else if (key == titles[9])// "Ins pt mid"
@@ -483,7 +483,7 @@ namespace c3d_switchtable
                                     {
                                         tr = dwgDb.TransactionManager.StartOpenCloseTransaction();
                                         Line rEnt = (Line)tr.GetObject(id, OpenMode.ForRead);
-                                        acTable.Cells[row, col].Value = RoundStr(rEnt.EndPoint.X, 3) + " " + RoundStr(rEnt.EndPoint.Y, dec);
+                                        acTable.Cells[row, col].Value = RoundStr(rEnt.EndPoint.X, dec) + " " + RoundStr(rEnt.EndPoint.Y, dec);
                                         tr.Commit();
                                     }
                                     else if (key == titles[11])// "Rail type"
@@ -501,15 +501,15 @@ namespace c3d_switchtable
                                     else if (key == titles[14])// "Customer"
                                     {
                                         ObjectId alId = ObjectId.Null;
-                                        object customer = XData.GetData("C3D_TO_AXIS_NAME", id, (short)DxfCode.ExtendedDataAsciiString);
-                                        if (customer == null) customer = XData.GetData("C3D_TO_AXIS_NAME1", id, (short)DxfCode.ExtendedDataAsciiString);
+                                        object axisHandle = XData.GetData("C3D_TO_AXIS_NAME", id, (short)DxfCode.ExtendedDataAsciiString);
+                                        if (axisHandle == null) axisHandle = XData.GetData("C3D_TO_AXIS_NAME1", id, (short)DxfCode.ExtendedDataAsciiString);
                                         try
                                         {
                                             // Stored as a hexadecimal handle string, with
                                             // C3D_TO_AXIS_NAME1 used when C3D_TO_AXIS_NAME is
                                             // absent. A parse or lookup failure is swallowed, so
                                             // alId stays Null and the cell is left empty.
-                                            Handle h = new Handle(long.Parse(customer.ToString(), System.Globalization.NumberStyles.AllowHexSpecifier));
+                                            Handle h = new Handle(long.Parse(axisHandle.ToString(), System.Globalization.NumberStyles.AllowHexSpecifier));
                                             alId = Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase.GetObjectId(false, h, 0);
                                         }
                                         catch { }
@@ -564,20 +564,20 @@ namespace c3d_switchtable
                                                 tr.Commit();
                                             }
                                         }
-                                        acTable.Cells[row, col].Value = RoundStr(spd, 3);
+                                        acTable.Cells[row, col].Value = RoundStr(spd, dec);
                                     }
                                     else if (key == titles[18])// "Speed V"
                                     {
                                         var spd = XData.GetData("C3D_TO_V", id, (short)DxfCode.ExtendedDataReal);
-                                        if (spd != null) acTable.Cells[row, col].Value = RoundStr((double)spd, 3);
+                                        if (spd != null) acTable.Cells[row, col].Value = RoundStr((double)spd, dec);
                                     }
-                                    else if (key == titles[19])// "Mini arc radios axis"
+                                    else if (key == titles[19])// "Mini arc radius axis"
                                     {
                                         ObjectId alId = ObjectId.Null;
-                                        object customer = XData.GetData("C3D_TO_AXIS_NAME2", id, (short)DxfCode.ExtendedDataAsciiString);
+                                        object axisHandle = XData.GetData("C3D_TO_AXIS_NAME2", id, (short)DxfCode.ExtendedDataAsciiString);
                                         try
                                         {
-                                            Handle h = new Handle(long.Parse(customer.ToString(), System.Globalization.NumberStyles.AllowHexSpecifier));
+                                            Handle h = new Handle(long.Parse(axisHandle.ToString(), System.Globalization.NumberStyles.AllowHexSpecifier));
                                             alId = Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase.GetObjectId(false, h, 0);
                                         }
                                         catch { }
@@ -591,13 +591,13 @@ namespace c3d_switchtable
                                             }
                                         }
                                     }
-                                    else if (key == titles[20])// "Mini arc radial V"
+                                    else if (key == titles[20])// "Mini arc radius V"
                                     {
                                         var axi = XData.GetData("C3D_TO_AXIS_NAME2", id, (short)DxfCode.ExtendedDataAsciiString);
                                         if (axi != null)
                                         {
                                             var spd = XData.GetData("C3D_TO_V", id, (short)DxfCode.ExtendedDataReal);
-                                            if (spd != null) acTable.Cells[row, col].Value = RoundStr((double)spd, 3);
+                                            if (spd != null) acTable.Cells[row, col].Value = RoundStr((double)spd, dec);
                                         }
                                     }
                                     acTable.Cells[row, col].TextHeight = textHeight;
@@ -647,7 +647,7 @@ namespace c3d_switchtable
                                     tr.Dispose();
                                     return;
                                 }
-                                acTable.Position = (Point3d)ppr.Value;
+                                acTable.Position = ppr.Value;
                             }
                             else
                             {
@@ -671,18 +671,18 @@ namespace c3d_switchtable
                             XData.SetData(newTable, "SWTABLE_ROWHEIGHT", rowHeight, (short)DxfCode.ExtendedDataReal);
                             XData.SetData(newTable, "SWTABLE_TEXTHEIGHT", textHeight, (short)DxfCode.ExtendedDataReal);
                             XData.SetData(newTable, "SWTABLE_COLOR", color, (short)DxfCode.ExtendedDataAsciiString);
-                            XData.SetData(newTable, "SWTABLE_TYPE", ii, (short)DxfCode.ExtendedDataInteger32);
-                            XData.SetData(newTable, "SWTABLE_MYAX", myax, (short)DxfCode.ExtendedDataAsciiString);
+                            XData.SetData(newTable, "SWTABLE_TYPE", tableType, (short)DxfCode.ExtendedDataInteger32);
+                            XData.SetData(newTable, "SWTABLE_MYAX", alignmentName, (short)DxfCode.ExtendedDataAsciiString);
 
                             // Handles are joined with ';' and the trailing separator is then
                             // removed. For example, handles 2A and 3F give "2A;3F". Only type 3
                             // tables pass toids, so for the other types SWTABLE_IDS is not
                             // written.
-                            foreach (ObjectId asd in toids)
-                                suffix = suffix + asd.Handle.ToString() + ";";
+                            foreach (ObjectId turnoutId in toids)
+                                handles = handles + turnoutId.Handle.ToString() + ";";
 
-                                if (suffix.Length > 0) suffix = suffix.Remove(suffix.Length - 1);
-                            if (suffix.Length > 0) XData.SetData(newTable, "SWTABLE_IDS", suffix, (short)DxfCode.ExtendedDataAsciiString);
+                                if (handles.Length > 0) handles = handles.Remove(handles.Length - 1);
+                            if (handles.Length > 0) XData.SetData(newTable, "SWTABLE_IDS", handles, (short)DxfCode.ExtendedDataAsciiString);
                         }
                     }
                 }
@@ -719,42 +719,42 @@ namespace c3d_switchtable
                     if (acSSPrompt.Value != null)
                     {
                         ObjectId[] eIds = acSSPrompt.Value.GetObjectIds();
-                        foreach (ObjectId id2 in eIds)
+                        foreach (ObjectId tableId in eIds)
                         {
                             oids.Clear();
 
-                            object preset = XData.GetData("SWTABLE_PRESET", id2, (short)DxfCode.ExtendedDataAsciiString);
-                            object rheight = XData.GetData("SWTABLE_ROWHEIGHT", id2, (short)DxfCode.ExtendedDataReal);
-                            object theight = XData.GetData("SWTABLE_TEXTHEIGHT", id2, (short)DxfCode.ExtendedDataReal);
-                            object scolor = XData.GetData("SWTABLE_COLOR", id2, (short)DxfCode.ExtendedDataAsciiString);
-                            object stype = XData.GetData("SWTABLE_TYPE", id2, (short)DxfCode.ExtendedDataInteger32);
-                            object smyax = XData.GetData("SWTABLE_MYAX", id2, (short)DxfCode.ExtendedDataAsciiString);
+                            object preset = XData.GetData("SWTABLE_PRESET", tableId, (short)DxfCode.ExtendedDataAsciiString);
+                            object rheight = XData.GetData("SWTABLE_ROWHEIGHT", tableId, (short)DxfCode.ExtendedDataReal);
+                            object theight = XData.GetData("SWTABLE_TEXTHEIGHT", tableId, (short)DxfCode.ExtendedDataReal);
+                            object scolor = XData.GetData("SWTABLE_COLOR", tableId, (short)DxfCode.ExtendedDataAsciiString);
+                            object stype = XData.GetData("SWTABLE_TYPE", tableId, (short)DxfCode.ExtendedDataInteger32);
+                            object smyax = XData.GetData("SWTABLE_MYAX", tableId, (short)DxfCode.ExtendedDataAsciiString);
                             if (preset != null && rheight != null && theight != null && scolor != null && stype != null)
                             {
                                 if ((int)stype == 1)
                                 {
-                                    Table tid = (Table)tr.GetObject(id2, OpenMode.ForWrite);
+                                    Table oldTable = (Table)tr.GetObject(tableId, OpenMode.ForWrite);
 
                                     // The new table is placed exactly where the old one was;
                                     // the old one is erased once the new one is drawn, so a
                                     // failed redraw leaves it in place.
-                                    object inspt = tid.Position;
+                                    object inspt = oldTable.Position;
 
                                     DrawTable((string)preset, (double)rheight, (double)theight, (string)scolor, (int)stype, (string)smyax, ref oids, inspt);
-                                    tid.Erase();
+                                    oldTable.Erase();
                                 }
                                 else if ((int)stype == 2)
                                 {
-                                    Table tid = (Table)tr.GetObject(id2, OpenMode.ForWrite);
+                                    Table oldTable = (Table)tr.GetObject(tableId, OpenMode.ForWrite);
 
-                                    object inspt = tid.Position;
+                                    object inspt = oldTable.Position;
 
                                     DrawTable((string)preset, (double)rheight, (double)theight, (string)scolor, (int)stype, (string)smyax, ref oids, inspt);
-                                    tid.Erase();
+                                    oldTable.Erase();
                                 }
                                 else if ((int)stype == 3)
                                 {
-                                    object stoids = XData.GetData("SWTABLE_IDS", id2, (short)DxfCode.ExtendedDataAsciiString);
+                                    object stoids = XData.GetData("SWTABLE_IDS", tableId, (short)DxfCode.ExtendedDataAsciiString);
                                     if (stoids != null)
                                     {
                                         // Each stored handle is turned back into an id. Handles
@@ -762,12 +762,12 @@ namespace c3d_switchtable
                                         // erased, are skipped, so the rebuilt table lists only the
                                         // turnouts that can still be found.
                                         string[] hds = ((string)stoids).Split(';');
-                                        foreach (var asd in hds)
+                                        foreach (var handleText in hds)
                                         {
                                             Handle h;
                                             try
                                             {
-                                                h = new Handle(long.Parse(asd, System.Globalization.NumberStyles.AllowHexSpecifier));
+                                                h = new Handle(long.Parse(handleText, System.Globalization.NumberStyles.AllowHexSpecifier));
                                                 id = Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase.GetObjectId(false, h, 0);
                                                 if (!id.IsErased) oids.Add(id);
                                             }
@@ -778,12 +778,12 @@ namespace c3d_switchtable
                                         // resolved.
                                         if (hds.Length > 0)
                                         {
-                                            Table tid = (Table)tr.GetObject(id2, OpenMode.ForWrite);
+                                            Table oldTable = (Table)tr.GetObject(tableId, OpenMode.ForWrite);
 
-                                            object inspt = tid.Position;
+                                            object inspt = oldTable.Position;
 
                                             DrawTable((string)preset, (double)rheight, (double)theight, (string)scolor, (int)stype, (string)smyax, ref oids, inspt);
-                                            tid.Erase();
+                                            oldTable.Erase();
                                         }
                                     }
                                 }
@@ -800,14 +800,14 @@ namespace c3d_switchtable
             }
         }
 
-        internal static void RefreshCombo2(ComboBox cb)
+        internal static void RefreshAlignmentList(ComboBox cb)
         {
             string package = "";
             List<string> axisNames = new List<string>();
             GetAllAxis(ref axisNames, package);
-            foreach (var asd in axisNames)
+            foreach (var name in axisNames)
             {
-                cb.Items.Add(asd);
+                cb.Items.Add(name);
             }
             if (axisNames.Count > 0) cb.SelectedIndex = 0;
         }

@@ -60,11 +60,10 @@ namespace c3d_switchtable
             // A null object, missing application data, or a type code that matches none of the
             // four supported codes all give null.
             object retObj = null;
-            DBObject dbObj = entity;
-            if (dbObj != null)
+            if (entity != null)
             {
                 // Get the application's extended data for this entity
-                ResultBuffer rb = dbObj.GetXDataForApplication(EEDName);
+                ResultBuffer rb = entity.GetXDataForApplication(EEDName);
                 if (rb != null)
                 {
                     TypedValue[] tvArr = rb.AsArray();
@@ -116,13 +115,13 @@ namespace c3d_switchtable
             using (transaction)            {
                 DBObject ent = transaction.GetObject(objId, OpenMode.ForRead);
                 if (type == (short)DxfCode.ExtendedDataReal )                {
-                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue((int)type, (double)value));
+                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue(type, (double)value));
                 }else if(type == (short)DxfCode.ExtendedDataInteger32 ){
-                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName),new TypedValue((int)type, (int)value));
+                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName),new TypedValue(type, (int)value));
                 }else if (type == (short)DxfCode.ExtendedDataAsciiString)                {
-                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue((int)type, (string)value));
+                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue(type, (string)value));
                 }else if (type == (short)DxfCode.ExtendedDataInteger16)                {
-                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue((int)type, (short)value));
+                    resBuff = new ResultBuffer(new TypedValue((int)DxfCode.ExtendedDataRegAppName, EEDName), new TypedValue(type, (short)value));
                 }                
                 // The application name must be registered in the table before data under that name
                 // is attached to the object.
