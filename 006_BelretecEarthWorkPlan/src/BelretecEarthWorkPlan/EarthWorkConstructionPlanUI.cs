@@ -34,12 +34,12 @@ namespace BelretecEarthWorkPlan
 
         private void CreateButton_Click(object sender, EventArgs e)
         {
-            bool flag1 = false;
+            bool planCreated = false;
             CreatingPlanGroupBox.Visible = true;
             CreatingPlanProgressBar.Visible = true;
-            string existingSurfaceComboBox = ExistingSurfaceComboBox.Text;
-            string finishedSurfaceComboBox = FinishedSurfaceComboBox.Text;
-            string earthWorkEntityName = existingSurfaceComboBox + "@" + finishedSurfaceComboBox;
+            string existingSurfaceName = ExistingSurfaceComboBox.Text;
+            string finishedSurfaceName = FinishedSurfaceComboBox.Text;
+            string earthWorkEntityName = existingSurfaceName + "@" + finishedSurfaceName;
             Utilities.EarthWorkSetting.XSpace = Convert.ToDouble(horizontal_interval.TrimEnd('\''));
             Utilities.EarthWorkSetting.YSpace = Convert.ToDouble(vertical_interval.TrimEnd('\''));
             // Entities already drawn for this existing@finished surface pair are removed once the
@@ -65,9 +65,9 @@ namespace BelretecEarthWorkPlan
             if (rotation_angle_value == 0.0 && angle_between_grid_lines_value == 1.570796326794895)
             {
                 if (m_PlContour != null)
-                    flag1 = DrawEarthWorkPline(existingSurfaceComboBox, finishedSurfaceComboBox, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkPline(existingSurfaceName, finishedSurfaceName, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
                 else
-                    flag1 = DrawEarthWorkSurf(existingSurfaceComboBox, finishedSurfaceComboBox, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkSurf(existingSurfaceName, finishedSurfaceName, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
             }
             else if (drawable)
             {
@@ -77,29 +77,29 @@ namespace BelretecEarthWorkPlan
                 // Both surfaces are rotated by the negative grid angle about the typed base point
                 // so the grid becomes axis-aligned for the draw calls; they are rotated back after
                 // drawing, so an exception in between leaves them rotated.
-                g_oAllSurfs[finishedSurfaceComboBox].Rotate(Utilities.BasePoint, -rotation_angle_value);
-                g_oAllSurfs[existingSurfaceComboBox].Rotate(Utilities.BasePoint, -rotation_angle_value);
+                g_oAllSurfs[finishedSurfaceName].Rotate(Utilities.BasePoint, -rotation_angle_value);
+                g_oAllSurfs[existingSurfaceName].Rotate(Utilities.BasePoint, -rotation_angle_value);
                 if (m_PlContour != null)
                 {
                     // The boundary gets the same temporary rotation as the surfaces so it stays
                     // aligned with them, and is restored right after drawing.
                     m_PlContour.Rotate(Utilities.BasePoint, -rotation_angle_value);
-                    flag1 = DrawEarthWorkPline(existingSurfaceComboBox, finishedSurfaceComboBox, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkPline(existingSurfaceName, finishedSurfaceName, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
                     m_PlContour.Rotate(Utilities.BasePoint, rotation_angle_value);
                 }
                 else
-                    flag1 = DrawEarthWorkSurf(existingSurfaceComboBox, finishedSurfaceComboBox, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkSurf(existingSurfaceName, finishedSurfaceName, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
                 // Undoing the rotation must use the same base point and angle; Utilities.BasePoint
                 // is shared, so it must not be changed by the draw calls.
-                g_oAllSurfs[finishedSurfaceComboBox].Rotate(Utilities.BasePoint, rotation_angle_value);
-                g_oAllSurfs[existingSurfaceComboBox].Rotate(Utilities.BasePoint, rotation_angle_value);
+                g_oAllSurfs[finishedSurfaceName].Rotate(Utilities.BasePoint, rotation_angle_value);
+                g_oAllSurfs[existingSurfaceName].Rotate(Utilities.BasePoint, rotation_angle_value);
             }
             else
                 EWPApplication.MessageBox(Properties.Resources.PromptGridCannotBeDrawn);
             // The button status is reset before the success check, so it is updated whether or not
             // drawing succeeded.
             m_buttonclick = ButtonStatus.Others;
-            if (!flag1)
+            if (!planCreated)
                 return;
             EWPApplication.MessageBox(Properties.Resources.PromptCreateEarthWorkConstructionPlanSucceed);
             Close();
