@@ -58,16 +58,15 @@ namespace BelretecEarthWorkPlan
             // fails.
             Utilities.EarthWorkSetting.WriteToFile();
             ProgressBar empty = new ProgressBar();
-            ProgressBar creatingPlanProgressBar = CreatingPlanProgressBar;
             // Only a right angle between grid lines (pi/2, compared exactly) is drawn; any other
             // angle, or a rotation angle that did not read (ERROR), falls to the final else, which
             // reports that and leaves the form open.
             if (rotation_angle_value == 0.0 && angle_between_grid_lines_value == 1.570796326794895)
             {
                 if (m_PlContour != null)
-                    planCreated = DrawEarthWorkPline(existingSurfaceName, finishedSurfaceName, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkPline(existingSurfaceName, finishedSurfaceName, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref CreatingPlanProgressBar);
                 else
-                    planCreated = DrawEarthWorkSurf(existingSurfaceName, finishedSurfaceName, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkSurf(existingSurfaceName, finishedSurfaceName, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref CreatingPlanProgressBar);
             }
             else if (drawable)
             {
@@ -84,11 +83,11 @@ namespace BelretecEarthWorkPlan
                     // The boundary gets the same temporary rotation as the surfaces so it stays
                     // aligned with them, and is restored right after drawing.
                     m_PlContour.Rotate(Utilities.BasePoint, -rotation_angle_value);
-                    planCreated = DrawEarthWorkPline(existingSurfaceName, finishedSurfaceName, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkPline(existingSurfaceName, finishedSurfaceName, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref CreatingPlanProgressBar);
                     m_PlContour.Rotate(Utilities.BasePoint, rotation_angle_value);
                 }
                 else
-                    planCreated = DrawEarthWorkSurf(existingSurfaceName, finishedSurfaceName, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkSurf(existingSurfaceName, finishedSurfaceName, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref CreatingPlanProgressBar);
                 // Undoing the rotation must use the same base point and angle; Utilities.BasePoint
                 // is shared, so it must not be changed by the draw calls.
                 g_oAllSurfs[finishedSurfaceName].Rotate(Utilities.BasePoint, rotation_angle_value);
