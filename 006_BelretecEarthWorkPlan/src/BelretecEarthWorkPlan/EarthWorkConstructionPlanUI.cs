@@ -110,35 +110,35 @@ namespace BelretecEarthWorkPlan
         /// <param name="sDgnSurfName">地块曲面对象名称</param>
         public double[] FindBasePoint(string sDgnSurfName)
         {
-            BelretecSurface g_oAllSurf = g_oAllSurfs[sDgnSurfName];
-            double[] dGridCoordinates = (double[])g_oAllSurf.Points;
-            int num = dGridCoordinates.Length;
+            BelretecSurface surface = g_oAllSurfs[sDgnSurfName];
+            double[] dGridCoordinates = (double[])surface.Points;
+            int length = dGridCoordinates.Length;
             double[] dCoordinates = new double[4];
             // Takes x and y of the middle point of the flat x,y,z coordinate array.
-            dCoordinates[0] = dGridCoordinates[num / 6 * 3];
-            dCoordinates[1] = dGridCoordinates[num / 6 * 3 + 1];
+            dCoordinates[0] = dGridCoordinates[length / 6 * 3];
+            dCoordinates[1] = dGridCoordinates[length / 6 * 3 + 1];
             dCoordinates[2] = dCoordinates[0] + 100.0;
             dCoordinates[3] = dCoordinates[1];
             AcadLWPolyline acadLwPolyline = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
-            double[] numArray = new double[3];
-            numArray[0] = dCoordinates[0];
-            numArray[1] = dCoordinates[1];
-            numArray[2] = 0.0;
-            acadLwPolyline.Rotate(numArray, rotation_angle_value);
-            AcadLWPolyline plArc = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
+            double[] basePoint = new double[3];
+            basePoint[0] = dCoordinates[0];
+            basePoint[1] = dCoordinates[1];
+            basePoint[2] = 0.0;
+            acadLwPolyline.Rotate(basePoint, rotation_angle_value);
+            AcadLWPolyline perpendicularLine = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
             // The second polyline is turned a further pi/2, perpendicular to the first.
-            plArc.Rotate(numArray, rotation_angle_value + 1.570796326794895);
+            perpendicularLine.Rotate(basePoint, rotation_angle_value + 1.570796326794895);
             double moveDistance = 0.1;
             // The line moves off the surface along the section line; the start of the first line that
             // no longer crosses the surface is the base point.
             while (true)
             {
-                object intersectPoints = g_oAllSurf.IntersectWith(acadLwPolyline, AcExtendOption.acExtendBoth);
+                object intersectPoints = surface.IntersectWith(acadLwPolyline, AcExtendOption.acExtendBoth);
                 if (((double[])intersectPoints).Length == 0)
                 {
                     acadLwPolyline.Delete();
-                    plArc.Delete();
-                    return numArray;
+                    perpendicularLine.Delete();
+                    return basePoint;
                 }
                 // Each pass moves the line along the normal to the rotated direction, 0.1 further
                 // than the pass before, so after n passes the offset is 0.05*n*(n+1); for an angle
@@ -148,11 +148,11 @@ namespace BelretecEarthWorkPlan
                 dCoordinates[2] = dCoordinates[0] + 100.0;
                 dCoordinates[3] = dCoordinates[1];
                 acadLwPolyline.Delete();
-                numArray[0] = dCoordinates[0];
-                numArray[1] = dCoordinates[1];
-                numArray[2] = 0.0;
+                basePoint[0] = dCoordinates[0];
+                basePoint[1] = dCoordinates[1];
+                basePoint[2] = 0.0;
                 acadLwPolyline = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
-                acadLwPolyline.Rotate(numArray, rotation_angle_value);
+                acadLwPolyline.Rotate(basePoint, rotation_angle_value);
                 moveDistance += 0.1;
             }
         }
