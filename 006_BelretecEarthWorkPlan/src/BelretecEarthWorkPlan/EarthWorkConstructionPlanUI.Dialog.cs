@@ -93,7 +93,7 @@ namespace BelretecEarthWorkPlan
             rotation_angle_value = Utilities.StringToAngle2(RotationAngleTextBox.Text);
             angle_between_grid_lines_value = Utilities.StringToAngle2(GridLinesAngleTextBox.Text);
             statistical_table = StatisticalTableCheckBox.Checked;
-            distance_lable = DistanceLabelCheckBox.Checked;
+            distance_label = DistanceLabelCheckBox.Checked;
             method = MethodComboBox.Text;
         }
 

@@ -27,7 +27,7 @@ namespace BelretecEarthWorkPlan
         private string vertical_interval;
         private double angle_between_grid_lines_value;
         private bool statistical_table;
-        private bool distance_lable;
+        private bool distance_label;
         private string method;
         private System.Collections.ArrayList SurfaceArray;
         private BelretecSurfaces g_oAllSurfs;
@@ -49,7 +49,7 @@ namespace BelretecEarthWorkPlan
             if (drawable)
                 DeleteThisEarthWorkEntities(ref Utilities.EarthWorkSetting, earthWorkEntityName);
             Utilities.EarthWorkSetting.DrawHorVerStatTable = statistical_table;
-            Utilities.EarthWorkSetting.DrawStatGridSpace = distance_lable;
+            Utilities.EarthWorkSetting.DrawStatGridSpace = distance_label;
             if (method == Properties.Resources.NameAccuracyMethod)
                 Utilities.EarthWorkSetting.AccurateCalculate = true;
             else
