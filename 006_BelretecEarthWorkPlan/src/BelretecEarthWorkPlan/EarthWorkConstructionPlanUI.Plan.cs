@@ -198,7 +198,7 @@ namespace BelretecEarthWorkPlan
 
             // Tag the plan, and turn it onto the rotated grid: the surfaces were turned the other
             // way for the drawing.
-            short[] xdataTypes = { 1001, 1000 };
+            short[] xdataTypes = { (short)DxfCode.ExtendedDataRegAppName, (short)DxfCode.ExtendedDataAsciiString };
             object[] xdataValues = { PlanXDataApplication, name };
             foreach (AcadEntity entity in drawn)
             {
