@@ -511,7 +511,7 @@ namespace BelretecEarthWorkPlan
         /// </summary>
         /// <param name="color">AutoCAD color we're looking to convert</param>
         /// <returns>BGR representation of the color as a long</returns>
-        public static long SetRGBValue(AcCmColor color)
+        public static long ColorToBGRValue(AcCmColor color)
         {
             var drawcolor = color.ColorValue;
             // ToArgb as hex. The last six digits are RRGGBB.
