@@ -27,19 +27,19 @@ namespace BelretecEarthWorkPlan
         private string vertical_interval;
         private double angle_between_grid_lines_value;
         private bool statistical_table;
-        private bool distance_lable;
+        private bool distance_label;
         private string method;
         private System.Collections.ArrayList SurfaceArray;
         private BelretecSurfaces g_oAllSurfs;
 
         private void CreateButton_Click(object sender, EventArgs e)
         {
-            bool flag1 = false;
+            bool planCreated = false;
             CreatingPlanGroupBox.Visible = true;
             CreatingPlanProgressBar.Visible = true;
-            string existingSurfaceComboBox = ExistingSurfaceComboBox.Text;
-            string finishedSurfaceComboBox = FinishedSurfaceComboBox.Text;
-            string earthWorkEntityName = existingSurfaceComboBox + "@" + finishedSurfaceComboBox;
+            string existingSurfaceName = ExistingSurfaceComboBox.Text;
+            string finishedSurfaceName = FinishedSurfaceComboBox.Text;
+            string earthWorkEntityName = existingSurfaceName + "@" + finishedSurfaceName;
             Utilities.EarthWorkSetting.XSpace = Convert.ToDouble(horizontal_interval.TrimEnd('\''));
             Utilities.EarthWorkSetting.YSpace = Convert.ToDouble(vertical_interval.TrimEnd('\''));
             // Entities already drawn for this existing@finished surface pair are removed once the
@@ -49,7 +49,7 @@ namespace BelretecEarthWorkPlan
             if (drawable)
                 DeleteThisEarthWorkEntities(ref Utilities.EarthWorkSetting, earthWorkEntityName);
             Utilities.EarthWorkSetting.DrawHorVerStatTable = statistical_table;
-            Utilities.EarthWorkSetting.DrawStatGridSpace = distance_lable;
+            Utilities.EarthWorkSetting.DrawStatGridSpace = distance_label;
             if (method == Properties.Resources.NameAccuracyMethod)
                 Utilities.EarthWorkSetting.AccurateCalculate = true;
             else
@@ -58,16 +58,15 @@ namespace BelretecEarthWorkPlan
             // fails.
             Utilities.EarthWorkSetting.WriteToFile();
             ProgressBar empty = new ProgressBar();
-            ProgressBar creatingPlanProgressBar = CreatingPlanProgressBar;
             // Only a right angle between grid lines (pi/2, compared exactly) is drawn; any other
             // angle, or a rotation angle that did not read (ERROR), falls to the final else, which
             // reports that and leaves the form open.
             if (rotation_angle_value == 0.0 && angle_between_grid_lines_value == 1.570796326794895)
             {
                 if (m_PlContour != null)
-                    flag1 = DrawEarthWorkPline(existingSurfaceComboBox, finishedSurfaceComboBox, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkPline(existingSurfaceName, finishedSurfaceName, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref CreatingPlanProgressBar);
                 else
-                    flag1 = DrawEarthWorkSurf(existingSurfaceComboBox, finishedSurfaceComboBox, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkSurf(existingSurfaceName, finishedSurfaceName, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref CreatingPlanProgressBar);
             }
             else if (drawable)
             {
@@ -77,29 +76,29 @@ namespace BelretecEarthWorkPlan
                 // Both surfaces are rotated by the negative grid angle about the typed base point
                 // so the grid becomes axis-aligned for the draw calls; they are rotated back after
                 // drawing, so an exception in between leaves them rotated.
-                g_oAllSurfs[finishedSurfaceComboBox].Rotate(Utilities.BasePoint, -rotation_angle_value);
-                g_oAllSurfs[existingSurfaceComboBox].Rotate(Utilities.BasePoint, -rotation_angle_value);
+                g_oAllSurfs[finishedSurfaceName].Rotate(Utilities.BasePoint, -rotation_angle_value);
+                g_oAllSurfs[existingSurfaceName].Rotate(Utilities.BasePoint, -rotation_angle_value);
                 if (m_PlContour != null)
                 {
                     // The boundary gets the same temporary rotation as the surfaces so it stays
                     // aligned with them, and is restored right after drawing.
                     m_PlContour.Rotate(Utilities.BasePoint, -rotation_angle_value);
-                    flag1 = DrawEarthWorkPline(existingSurfaceComboBox, finishedSurfaceComboBox, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkPline(existingSurfaceName, finishedSurfaceName, m_PlContour, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref CreatingPlanProgressBar);
                     m_PlContour.Rotate(Utilities.BasePoint, rotation_angle_value);
                 }
                 else
-                    flag1 = DrawEarthWorkSurf(existingSurfaceComboBox, finishedSurfaceComboBox, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref creatingPlanProgressBar);
+                    planCreated = DrawEarthWorkSurf(existingSurfaceName, finishedSurfaceName, ref Utilities.EarthWorkSetting, m_nGridOriX, m_nGridOriY, ref empty, ref CreatingPlanProgressBar);
                 // Undoing the rotation must use the same base point and angle; Utilities.BasePoint
                 // is shared, so it must not be changed by the draw calls.
-                g_oAllSurfs[finishedSurfaceComboBox].Rotate(Utilities.BasePoint, rotation_angle_value);
-                g_oAllSurfs[existingSurfaceComboBox].Rotate(Utilities.BasePoint, rotation_angle_value);
+                g_oAllSurfs[finishedSurfaceName].Rotate(Utilities.BasePoint, rotation_angle_value);
+                g_oAllSurfs[existingSurfaceName].Rotate(Utilities.BasePoint, rotation_angle_value);
             }
             else
                 EWPApplication.MessageBox(Properties.Resources.PromptGridCannotBeDrawn);
             // The button status is reset before the success check, so it is updated whether or not
             // drawing succeeded.
             m_buttonclick = ButtonStatus.Others;
-            if (!flag1)
+            if (!planCreated)
                 return;
             EWPApplication.MessageBox(Properties.Resources.PromptCreateEarthWorkConstructionPlanSucceed);
             Close();
@@ -111,35 +110,35 @@ namespace BelretecEarthWorkPlan
         /// <param name="sDgnSurfName">地块曲面对象名称</param>
         public double[] FindBasePoint(string sDgnSurfName)
         {
-            BelretecSurface g_oAllSurf = g_oAllSurfs[sDgnSurfName];
-            double[] dGridCoordinates = (double[])g_oAllSurf.Points;
-            int num = dGridCoordinates.Length;
+            BelretecSurface surface = g_oAllSurfs[sDgnSurfName];
+            double[] dGridCoordinates = (double[])surface.Points;
+            int length = dGridCoordinates.Length;
             double[] dCoordinates = new double[4];
             // Takes x and y of the middle point of the flat x,y,z coordinate array.
-            dCoordinates[0] = dGridCoordinates[num / 6 * 3];
-            dCoordinates[1] = dGridCoordinates[num / 6 * 3 + 1];
+            dCoordinates[0] = dGridCoordinates[length / 6 * 3];
+            dCoordinates[1] = dGridCoordinates[length / 6 * 3 + 1];
             dCoordinates[2] = dCoordinates[0] + 100.0;
             dCoordinates[3] = dCoordinates[1];
             AcadLWPolyline acadLwPolyline = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
-            double[] numArray = new double[3];
-            numArray[0] = dCoordinates[0];
-            numArray[1] = dCoordinates[1];
-            numArray[2] = 0.0;
-            acadLwPolyline.Rotate(numArray, rotation_angle_value);
-            AcadLWPolyline plArc = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
+            double[] basePoint = new double[3];
+            basePoint[0] = dCoordinates[0];
+            basePoint[1] = dCoordinates[1];
+            basePoint[2] = 0.0;
+            acadLwPolyline.Rotate(basePoint, rotation_angle_value);
+            AcadLWPolyline perpendicularLine = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
             // The second polyline is turned a further pi/2, perpendicular to the first.
-            plArc.Rotate(numArray, rotation_angle_value + 1.570796326794895);
+            perpendicularLine.Rotate(basePoint, rotation_angle_value + 1.570796326794895);
             double moveDistance = 0.1;
             // The line moves off the surface along the section line; the start of the first line that
             // no longer crosses the surface is the base point.
             while (true)
             {
-                object intersectPoints = g_oAllSurf.IntersectWith(acadLwPolyline, AcExtendOption.acExtendBoth);
+                object intersectPoints = surface.IntersectWith(acadLwPolyline, AcExtendOption.acExtendBoth);
                 if (((double[])intersectPoints).Length == 0)
                 {
                     acadLwPolyline.Delete();
-                    plArc.Delete();
-                    return numArray;
+                    perpendicularLine.Delete();
+                    return basePoint;
                 }
                 // Each pass moves the line along the normal to the rotated direction, 0.1 further
                 // than the pass before, so after n passes the offset is 0.05*n*(n+1); for an angle
@@ -149,11 +148,11 @@ namespace BelretecEarthWorkPlan
                 dCoordinates[2] = dCoordinates[0] + 100.0;
                 dCoordinates[3] = dCoordinates[1];
                 acadLwPolyline.Delete();
-                numArray[0] = dCoordinates[0];
-                numArray[1] = dCoordinates[1];
-                numArray[2] = 0.0;
+                basePoint[0] = dCoordinates[0];
+                basePoint[1] = dCoordinates[1];
+                basePoint[2] = 0.0;
                 acadLwPolyline = EWPApplication.BelretecXDocument.ModelSpace.AddLightWeightPolyline(dCoordinates);
-                acadLwPolyline.Rotate(numArray, rotation_angle_value);
+                acadLwPolyline.Rotate(basePoint, rotation_angle_value);
                 moveDistance += 0.1;
             }
         }
