@@ -21,19 +21,25 @@ Friend NotInheritable Class Ui
     Private Shared Sub Start()
         Dim started As New ManualResetEvent(False)
         Dim form As Form = Nothing
+        Dim failure As Exception = Nothing
         Dim t As New Thread(Sub()
-                                form = New Form()
-                                Dim h As IntPtr = form.Handle
-                                Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
-                                AddHandler timer.Tick, AddressOf AnswerDialogs
-                                timer.Start()
+                                Try
+                                    form = New Form()
+                                    Dim h As IntPtr = form.Handle
+                                    Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
+                                    AddHandler timer.Tick, AddressOf AnswerDialogs
+                                    timer.Start()
+                                Catch e As Exception
+                                    failure = e ' e.g. no display: the tests fail with it instead of waiting
+                                End Try
                                 started.Set()
-                                System.Windows.Forms.Application.Run()
+                                If failure Is Nothing Then System.Windows.Forms.Application.Run()
                             End Sub)
         t.IsBackground = True
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
         started.WaitOne()
+        If failure IsNot Nothing Then Throw New Exception("The UI thread did not start: " & failure.Message, failure)
         owner = form
         Run(Sub()
                 HostSession.Out = Output
