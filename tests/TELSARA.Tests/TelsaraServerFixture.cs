@@ -3,6 +3,11 @@ using System.IO;
 using System.Net;
 using System.Net.Sockets;
 using TELSARA.Computing;
+using Xunit;
+
+// One test class at a time: Mono's configuration, read when the first web request of a process is made, is not safe
+// to read from two threads at once, and a failed first read fails every later request of the run.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
 
 namespace TELSARA.Tests
 {
